@@ -42,7 +42,7 @@ Public Class DAInfo
     End Get
   End Property
 
-  Public ReadOnly Property LookUp As Object Implements Helper.IInfo.LookUp
+  Public ReadOnly Property LookUp As String Implements Helper.IInfo.LookUp
     Get
       Return _ei
     End Get
@@ -61,7 +61,7 @@ Public Class DAInfo
 		Return _dagId.Trim().CompareTo(sID)
 	End Function
 
-  Public Sub InvalidateCache()
+  Public Sub InvalidateCache() Implements Helper.IInfo.InvalidateCache
     DAInfoList.InvalidateCache()
   End Sub
 

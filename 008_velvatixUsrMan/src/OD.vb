@@ -248,10 +248,10 @@ Imports Velvatix.Helper.Context
   Public Shared Sub ApplyNewPassword(ByVal Oldpass As String, ByVal newpass As String)
    If Not SecurityCheck.PassValid(Oldpass) Then Throw New Security.SecurityException(SatResourceProxy.ResStr("ODINVALIDOLDPASS"))
    Dim Msg As String = String.Empty
-   If Not velvatix.Helper.PasswordRules.IsPasswordObeyedRules(newpass, Msg) Then
+   If Not velvatix.UsrMan.PasswordRules.IsPasswordObeyedRules(newpass, Msg) Then
     Throw New Security.SecurityException(Msg)
    End If
-   If velvatix.Helper.PasswordRules.GetPasswordRules.DonotUseOldPassword Then
+   If velvatix.UsrMan.PasswordRules.GetPasswordRules.DonotUseOldPassword Then
     If (velvatix.Helper.UserPasswordHistory.GetPasswordHistory(Velvatix.Helper.Context.velvatixContext.CurrentUserCode()).IsPasswordHasBeenUsed(newpass)) Then
      Throw New Security.SecurityException("This password has been used before")
     End If

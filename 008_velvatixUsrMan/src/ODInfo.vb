@@ -46,7 +46,7 @@ Imports Velvatix.Helper
    End Get
   End Property
 
-  Public ReadOnly Property LookUp() As String
+  Public ReadOnly Property LookUp() As String Implements Velvatix.Helper.IInfo.LookUp
    Get
     Return _roleId
    End Get
@@ -132,7 +132,7 @@ Imports Velvatix.Helper
 
 #End Region
 
-  Public Sub InvalidateCache()
+  Public Sub InvalidateCache() Implements Velvatix.Helper.IInfo.InvalidateCache
    ODInfoList.InvalidateCache()
   End Sub
 

@@ -927,7 +927,7 @@ Public ReadOnly Property RoleId() As String
         End If
 
     End Function
-    Public Sub InvalidateCache()
+    Public Sub InvalidateCache() Implements velvatix.Helper.IInfo.InvalidateCache
         OPInfoList.InvalidateCache()
     End Sub
 

@@ -1,0 +1,238 @@
+// Stand-in for CSLA .NET 3.x written for this project: editable business object with n-level undo.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Linq;
+using System.Runtime.Serialization;
+using Csla.Core;
+using Csla.Validation;
+
+namespace Csla
+{
+    [Serializable]
+    public abstract class BusinessBase<T> : IEditableBusinessObject, IPortalTarget, IEditableObject,
+        INotifyPropertyChanged, IDataErrorInfo, ICloneable
+        where T : BusinessBase<T>
+    {
+        private bool _isNew = true;
+        private bool _isDirty = true;
+        private bool _isDeleted;
+        [NotUndoable] private bool _isChild;
+        [NotUndoable] private bool _bindingEdit;
+        [NotUndoable] private Stack<UndoState> _undo = new Stack<UndoState>();
+        [NotUndoable] private ValidationRules _validationRules;
+
+        [field: NonSerialized]
+        public event PropertyChangedEventHandler PropertyChanged;
+
+        protected BusinessBase() { }
+
+        #region State
+
+        public bool IsNew { get { return _isNew; } }
+        public bool IsDeleted { get { return _isDeleted; } }
+        public virtual bool IsDirty { get { return _isDirty; } }
+        public virtual bool IsValid { get { return ValidationRules.IsValid; } }
+        public virtual bool IsSavable { get { return IsDirty && IsValid; } }
+        protected bool IsChild { get { return _isChild; } }
+        protected int EditLevel { get { return _undo.Count; } }
+
+        public virtual BrokenRulesCollection BrokenRulesCollection { get { return ValidationRules.GetBrokenRules(); } }
+
+        protected void MarkNew() { _isNew = true; _isDeleted = false; MarkDirty(); }
+        protected void MarkOld() { _isNew = false; MarkClean(); }
+        protected void MarkDirty() { MarkDirty(false); }
+        protected void MarkDirty(bool suppressEvent)
+        {
+            _isDirty = true;
+            if (!suppressEvent) OnPropertyChanged(string.Empty);
+        }
+        protected void MarkClean() { _isDirty = false; }
+        protected void MarkDeleted() { _isDeleted = true; MarkDirty(); }
+        protected void MarkAsChild() { _isChild = true; }
+
+        /// <summary>Marks a root object for deletion; the next Save deletes it.</summary>
+        public virtual void Delete()
+        {
+            if (_isChild) throw new NotSupportedException("A child object is deleted by removing it from its parent collection.");
+            MarkDeleted();
+        }
+
+        #endregion
+
+        #region Properties, identity
+
+        public bool CanReadProperty(string propertyName) { return true; }
+        public bool CanReadProperty(string propertyName, bool throwOnFalse) { return true; }
+        public bool CanWriteProperty(string propertyName) { return true; }
+        public bool CanWriteProperty(string propertyName, bool throwOnFalse) { return true; }
+
+        /// <summary>Marks the object dirty, re-checks the property's rules and raises PropertyChanged.</summary>
+        protected virtual void PropertyHasChanged(string propertyName)
+        {
+            MarkDirty(true);
+            foreach (var name in ValidationRules.CheckProperty(propertyName)) OnPropertyChanged(name);
+        }
+
+        protected virtual void OnPropertyChanged(string propertyName)
+        {
+            PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(propertyName));
+        }
+
+        protected virtual object GetIdValue() { return null; }
+
+        public override bool Equals(object obj)
+        {
+            if (ReferenceEquals(this, obj)) return true;
+            if (!(obj is T)) return false;
+            object id = GetIdValue();
+            return id != null && id.Equals(((T)obj).GetIdValue());
+        }
+
+        public override int GetHashCode()
+        {
+            object id = GetIdValue();
+            return id == null ? base.GetHashCode() : id.GetHashCode();
+        }
+
+        public override string ToString()
+        {
+            object id = GetIdValue();
+            return id == null ? base.ToString() : id.ToString();
+        }
+
+        #endregion
+
+        #region Rules
+
+        /// <summary>Created on first use; AddBusinessRules runs once per instance (again after deserialization).</summary>
+        protected ValidationRules ValidationRules
+        {
+            get
+            {
+                if (_validationRules == null) _validationRules = new ValidationRules(this);
+                else if (_validationRules.IsAttached) return _validationRules;
+                else _validationRules.Attach(this);
+                AddBusinessRules();
+                AddAuthorizationRules();
+                return _validationRules;
+            }
+        }
+
+        protected virtual void AddBusinessRules() { }
+        protected virtual void AddAuthorizationRules() { }
+
+        string IDataErrorInfo.Error
+        {
+            get { return IsValid ? string.Empty : string.Join(Environment.NewLine, BrokenRulesCollection.Where(r => r.Severity == RuleSeverity.Error).Select(r => r.Description)); }
+        }
+
+        string IDataErrorInfo.this[string columnName]
+        {
+            get
+            {
+                var rule = ValidationRules.GetBrokenRules().GetFirstBrokenRule(columnName);
+                return rule == null ? string.Empty : rule.Description;
+            }
+        }
+
+        #endregion
+
+        #region N-level undo
+
+        public void BeginEdit() { _undo.Push(Utilities.TakeSnapshot(this, ValidationRules.BrokenList)); }
+
+        public void CancelEdit()
+        {
+            _bindingEdit = false;
+            if (_undo.Count == 0) return;
+            ValidationRules.BrokenList = (List<BrokenRule>)Utilities.RestoreSnapshot(this, _undo.Pop());
+            OnPropertyChanged(string.Empty);
+        }
+
+        public void ApplyEdit()
+        {
+            _bindingEdit = false;
+            if (_undo.Count > 0) _undo.Pop();
+        }
+
+        void IEditableObject.BeginEdit()
+        {
+            if (_bindingEdit) return;
+            _bindingEdit = true;
+            BeginEdit();
+        }
+
+        void IEditableObject.EndEdit() { if (_bindingEdit) ApplyEdit(); }
+        void IEditableObject.CancelEdit() { if (_bindingEdit) CancelEdit(); }
+
+        int IEditableBusinessObject.EditLevel { get { return EditLevel; } }
+        void IEditableBusinessObject.CopyState() { BeginEdit(); }
+        void IEditableBusinessObject.UndoChanges() { CancelEdit(); }
+        void IEditableBusinessObject.AcceptChanges() { ApplyEdit(); }
+        void IEditableBusinessObject.DeleteChild()
+        {
+            if (!_isChild) throw new NotSupportedException("Only a child object can be deleted through its collection.");
+            MarkDeleted();
+        }
+
+        #endregion
+
+        #region Clone, save, data portal
+
+        public virtual T Clone() { return Utilities.DeepCopy((T)this); }
+        object ICloneable.Clone() { return Clone(); }
+
+        public virtual T Save()
+        {
+            if (_isChild) throw new NotSupportedException("A child object can not be saved directly; save its parent.");
+            if (!_isDeleted && !IsValid)
+                throw new ValidationException("Object is not valid and can not be saved: " + BrokenRulesCollection);
+            if (!IsDirty) return (T)this;
+            return DataPortal.Update((T)this);
+        }
+
+        /// <summary>With forceUpdate, a new object is saved as an update of an existing row.</summary>
+        public virtual T Save(bool forceUpdate)
+        {
+            if (forceUpdate && _isNew) _isNew = false;
+            return Save();
+        }
+
+        void IPortalTarget.MarkNewByPortal() { MarkNew(); }
+        void IPortalTarget.MarkOldByPortal() { MarkOld(); }
+        void IPortalTarget.UpdateByPortal()
+        {
+            if (_isDeleted)
+            {
+                if (_isNew) return;
+                DataPortal_DeleteSelf();
+                MarkNew();
+            }
+            else if (_isNew) { DataPortal_Insert(); MarkOld(); }
+            else { DataPortal_Update(); MarkOld(); }
+        }
+
+        protected virtual void DataPortal_Create() { ValidationRules.CheckRules(); }
+        protected virtual void DataPortal_Create(object criteria) { throw NotImplemented("DataPortal_Create"); }
+        protected virtual void DataPortal_Fetch(object criteria) { throw NotImplemented("DataPortal_Fetch"); }
+        protected virtual void DataPortal_Insert() { throw NotImplemented("DataPortal_Insert"); }
+        protected virtual void DataPortal_Update() { throw NotImplemented("DataPortal_Update"); }
+        protected virtual void DataPortal_DeleteSelf() { throw NotImplemented("DataPortal_DeleteSelf"); }
+        protected virtual void DataPortal_Delete(object criteria) { throw NotImplemented("DataPortal_Delete"); }
+        protected virtual void DataPortal_OnDataPortalInvoke(DataPortalEventArgs e) { }
+        protected virtual void DataPortal_OnDataPortalInvokeComplete(DataPortalEventArgs e) { }
+        protected virtual void DataPortal_OnDataPortalException(DataPortalEventArgs e, Exception ex) { }
+
+        private Exception NotImplemented(string method)
+        {
+            return new NotSupportedException(method + " is not implemented by " + GetType().FullName + ".");
+        }
+
+        [OnDeserialized]
+        private void OnDeserializedHandler(StreamingContext context) { OnDeserialized(context); }
+        protected virtual void OnDeserialized(StreamingContext context) { }
+
+        #endregion
+    }
+}

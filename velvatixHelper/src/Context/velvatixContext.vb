@@ -1,0 +1,23 @@
+Namespace Context
+
+    ''' <summary>
+    ''' Who is logged in and where the program runs.
+    ''' </summary>
+    Public Class velvatixContext
+
+        Public Shared Function CurrentUserCode() As String
+            Dim user As Security.Principal.IPrincipal = Csla.ApplicationContext.User
+            If user Is Nothing OrElse user.Identity Is Nothing Then Return String.Empty
+            Return If(user.Identity.Name, String.Empty)
+        End Function
+
+        ''' <summary>
+        ''' True inside the web client, where an HTTP request is being served.
+        ''' </summary>
+        Public Shared Function IsWebClient() As Boolean
+            Return System.Web.HttpContext.Current IsNot Nothing
+        End Function
+
+    End Class
+
+End Namespace
