@@ -386,6 +386,7 @@ Public ReadOnly Property Dtb() As String
         ' the same key with sub code "1". For example, 1000 characters give a 960-character
         ' first row and a 40-character second row.
         If _OPDATA.Length > 960 Then
+            Dim whole As String = _OPDATA
             _subCode = "1"
             _OPDATA = _OPDATA.Substring(960)
             'It can be done actually with one single composite update but for clarity of which processing is being dealt
@@ -397,6 +398,8 @@ Public ReadOnly Property Dtb() As String
                 cm.ExecuteNonQuery()
 
             End Using
+            _subCode = String.Empty
+            _OPDATA = whole
         End If
     End Sub
     Private Sub AddInsertParameters(ByVal cm As SqlCommand)
@@ -415,7 +418,7 @@ Public ReadOnly Property Dtb() As String
 
         ' The default permission is written into the data string at its schema position before
         ' sending, so it shares the string with the positional flags.
-        ClassSchema(Of OP).SetSubData("_defaultPermission", _defaultPermission, _OPDATA)
+        If _subCode = String.Empty Then ClassSchema(Of OP).SetSubData("_defaultPermission", _defaultPermission, _OPDATA)
         cm.Parameters.AddWithValue("@SUN_DATA", _OPDATA)
     End Sub
 

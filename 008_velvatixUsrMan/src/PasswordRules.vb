@@ -31,14 +31,14 @@ Public Class PasswordRules
     Private _keys As String
     Private _data As String
 
-    Private _donotUseOldPassword As String
+    Private _donotUseOldPassword As String = String.Empty
     Private _maximumPasswordAge As SmartInt32
     Private _minimumPasswordLength As SmartInt32
-    Private _mustHaveUpperCaseLetter As String
-    Private _mustHaveLowerCaseLetter As String
-    Private _mustHaveNumber As String
-    Private _mustHaveSpecialSymbol As String
-    Private _changePasswordInTheFirstLogin As String
+    Private _mustHaveUpperCaseLetter As String = String.Empty
+    Private _mustHaveLowerCaseLetter As String = String.Empty
+    Private _mustHaveNumber As String = String.Empty
+    Private _mustHaveSpecialSymbol As String = String.Empty
+    Private _changePasswordInTheFirstLogin As String = String.Empty
 
 
     ''' <summary>
@@ -399,7 +399,7 @@ Public Class PasswordRules
 
         cm.Parameters.AddWithValue("@VELVATIX_DB", String.Empty)
         cm.Parameters.AddWithValue("@VELVATIX_TB", VELVATIX_TB)
-        cm.Parameters.AddWithValue("@KEY_FIELDS", VELVATIX_TB)
+        cm.Parameters.AddWithValue("@KEY_FIELDS", If(_keys, String.Empty))
         cm.Parameters.AddWithValue("@LOOKUP", String.Empty)
         cm.Parameters.AddWithValue("@UPDATED", Today.ToSunDate)
         cm.Parameters.AddWithValue("@PSM_DATA", _data)
