@@ -77,4 +77,13 @@ Public Module spcExtensions
         Return d.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture)
     End Function
 
+    ''' <summary>
+    ''' The field a control stands for: its name without the control type at its end, so
+    ''' "EmpDesc0Label" and "EmpDesc0KryptonTextBox" give "EmpDesc0".
+    ''' </summary>
+    <Extension()>
+    Public Function RemoveSuffixOfControl(ByVal name As String) As String
+        Return Regex.Replace(If(name, String.Empty), "(Krypton)?(Label|TextBox|LinkLabel|Link|ComboBox|CheckBox|Button|DateTimePicker)[0-9]*$", String.Empty)
+    End Function
+
 End Module

@@ -12,6 +12,16 @@ Namespace Context
         End Function
 
         ''' <summary>
+        ''' Screens show raw keys instead of captions.
+        ''' </summary>
+        Public Shared Property DebugMode As Boolean
+
+        ''' <summary>
+        ''' The font of the user's text boxes.
+        ''' </summary>
+        Public Shared Property Font_Textbox As System.Drawing.Font = System.Windows.Forms.Control.DefaultFont
+
+        ''' <summary>
         ''' True inside the web client, where an HTTP request is being served.
         ''' </summary>
         Public Shared Function IsWebClient() As Boolean
