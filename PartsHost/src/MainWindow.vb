@@ -18,7 +18,7 @@ Public Class MainWindow
         Text = "velvatix"
         Size = New Size(1024, 700)
         StartPosition = FormStartPosition.CenterScreen
-        Dim split As New SplitContainer With {.Dock = DockStyle.Fill, .SplitterDistance = 220}
+        Dim split As New SplitContainer With {.Dock = DockStyle.Fill}
         split.Panel1.Controls.Add(Menu)
         split.Panel2.Controls.Add(Parts)
         Dim bar As New MenuStrip
@@ -29,6 +29,7 @@ Public Class MainWindow
         strip.Items.Add(Status)
         Controls.AddRange(New Control() {split, bar, strip})
         MainMenuStrip = bar
+        split.SplitterDistance = 220
         Tree.LoadTreeXMLText(Menu, menuXml)
         AddHandler Menu.NodeMouseDoubleClick, Sub(s, e) LaunchNode(e.Node)
         AddHandler Menu.KeyDown, Sub(s, e) If e.KeyCode = Keys.Enter AndAlso Menu.SelectedNode IsNot Nothing Then LaunchNode(Menu.SelectedNode)
@@ -108,6 +109,7 @@ Public Class MainWindow
         Dim window As Form = PartWindow(part, closing)
         _open.Add(part)
         window.Show(Me)
+        part.Floating = True
     End Sub
 
     Private Sub ShowAsDialog(ByVal part As UIPart, ByVal closing As FormClosingEventHandler)
@@ -128,16 +130,17 @@ Public Class MainWindow
     End Function
 
     ''' <summary>
-    ''' Moves a part from its tab into a window of its own, or back.
+    ''' Moves a part that has turned floating from its tab into a window of its own, and one that
+    ''' has turned docked back into a tab.
     ''' </summary>
     Private Sub ChangePartHosting(ByVal part As UIPart)
         Dim page As TabPage = TryCast(part.Parent, TabPage)
-        If page IsNot Nothing Then
+        If part.Floating AndAlso page IsNot Nothing Then
             page.Controls.Remove(part)
             Parts.TabPages.Remove(page)
             page.Dispose()
             PartWindow(part, Nothing).Show(Me)
-        Else
+        ElseIf Not part.Floating AndAlso page Is Nothing AndAlso part.FindForm IsNot Nothing Then
             Dim window As Form = part.FindForm
             window.Controls.Remove(part)
             window.Close()
