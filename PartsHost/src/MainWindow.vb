@@ -92,6 +92,10 @@ Public Class MainWindow
         Dim nodes As TreeNode() = Menu.Nodes.Find(cmdShortCut, True)
         If nodes.Length = 0 OrElse String.IsNullOrEmpty(CStr(nodes(0).Tag)) Then Return Nothing
         Dim className As String = CStr(nodes(0).Tag)
+        ' The parts' assemblies beside the program are loaded first, as no code may have touched them yet.
+        For Each file As String In IO.Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "velvatix*.dll")
+            Reflection.Assembly.LoadFrom(file)
+        Next
         Dim t As Type = AppDomain.CurrentDomain.GetAssemblies.Select(Function(a) a.GetType(className)).FirstOrDefault(Function(x) x IsNot Nothing)
         Return If(t Is Nothing, Nothing, Activator.CreateInstance(t, True))
     End Function
