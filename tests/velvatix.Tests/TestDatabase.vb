@@ -3,7 +3,7 @@ Imports System.IO
 
 ''' <summary>
 ''' Starts the SQL Server stand-in once per test run on a fresh database built from db/velvatix.sql,
-''' on the port of App.config, and stops it when the run ends.
+''' on the port of App.config's connection strings, and stops it when the run ends.
 ''' </summary>
 Public Class TestDatabase
 
@@ -14,7 +14,8 @@ Public Class TestDatabase
             If _server IsNot Nothing Then Return
             Dim folder As String = Path.GetDirectoryName(GetType(TestDatabase).Assembly.Location)
             Dim dbFile As String = Path.Combine(Path.GetTempPath(), "velvatix-tests-" & Guid.NewGuid.ToString("N") & ".db")
-            Dim start As New ProcessStartInfo("mono", String.Format("""{0}"" 14334 ""{1}""", Path.Combine(folder, "SqlServerStandIn.exe"), dbFile))
+            Dim port As Integer = New SqlClient.SqlConnectionStringBuilder(velvatix.Helper.Database.PhoebusConnection).DataSource.Split(","c)(1)
+            Dim start As New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}""", Path.Combine(folder, "SqlServerStandIn.exe"), port, dbFile))
             start.UseShellExecute = False
             start.RedirectStandardOutput = True
             _server = Process.Start(start)

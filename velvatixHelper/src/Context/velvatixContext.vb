@@ -12,6 +12,13 @@ Namespace Context
         End Function
 
         ''' <summary>
+        ''' The ledger the session works in: the database code that the login sets.
+        ''' </summary>
+        Public Shared Function CurrentLDG() As String
+            Return CStr(Csla.ApplicationContext.ClientContext("DTB"))
+        End Function
+
+        ''' <summary>
         ''' Screens show raw keys instead of captions.
         ''' </summary>
         Public Shared Property DebugMode As Boolean
