@@ -86,16 +86,24 @@ Public Class QueryLink
     End Property
 
     ''' <summary>
-    ''' The codes of the link source, read once.
+    ''' The codes of the link source, read once: the document register for "DOC", else the codes
+    ''' stored for the source.
     ''' </summary>
     Private Function Items() As List(Of IInfo)
-        If _items Is Nothing Then _items = BO.LinkSourceInfoList.GetLinkSourceInfoList(_linkSourceCode).Cast(Of IInfo).ToList
+        If _items Is Nothing Then
+            If _linkSourceCode = "DOC" Then
+                _items = BO.DM.DOCInfoList.GetDOCInfoList().Cast(Of IInfo).ToList
+            Else
+                _items = BO.LinkSourceInfoList.GetLinkSourceInfoList(_linkSourceCode).Cast(Of IInfo).ToList
+            End If
+        End If
         Return _items
     End Function
 
     Private Sub LinkClicked(ByVal sender As Object, ByVal e As EventArgs) Handles Link.LinkClicked
         If _linkTextBox Is Nothing OrElse _linkTextBox.ReadOnly OrElse Not _linkTextBox.Enabled Then Return
         _items = Nothing
+        If _linkSourceCode = "DOC" Then BO.DM.DOCInfoList.InvalidateCache()
         Dim code As String = _linkTextBox.Text
         Dim description As String = String.Empty
         If LinkSelector.SelectValue(Items(), code, description, _prompt) Then

@@ -98,11 +98,65 @@ Public Class UIGenPart
                 Else
                     UIKeyEntry()
                 End If
+            Case "First", "Previous", "Next", "Last", "Query"
+                If _state = State.Ready Then Navigate(cmd)
+            Case "Report"
+                ShowReport(GetMyReportDataset())
             Case "TransferIn"
                 TransferIn()
             Case Else
                 MyBase.RouteCommand(cmd)
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' Moves to another record of the business object's list, in the order of their codes: the
+    ''' first, the one before or after the record shown, the last, or the one picked from the list.
+    ''' </summary>
+    Private Sub Navigate(ByVal cmd As String)
+        Dim genObject As IGenPartObject = TryCast(_obj, IGenPartObject)
+        If genObject Is Nothing OrElse genObject.myQueryList Is Nothing Then
+            MyBase.RouteCommand(cmd)
+            Return
+        End If
+        Dim records As List(Of IInfo) = genObject.myQueryList.Cast(Of IInfo).ToList
+        If records.Count = 0 Then Return
+        Dim current As Integer = records.FindIndex(Function(r) r.Code = _obj.ToString)
+        Dim target As IInfo = Nothing
+        Select Case cmd
+            Case "First" : target = records.First
+            Case "Last" : target = records.Last
+            Case "Previous" : target = records(Math.Max(current - 1, 0))
+            Case "Next" : target = records(If(current < 0, 0, Math.Min(current + 1, records.Count - 1)))
+            Case "Query"
+                Dim code As String = _obj.ToString
+                If LinkSelector.SelectValue(records, code, Nothing, PartTitle) Then target = records.First(Function(r) r.Code = code)
+        End Select
+        If target Is Nothing Then Return
+        Try
+            _obj = genObject.GetBO(target.Code)
+            BindBO()
+            UIReset()
+        Catch ex As Exception
+            SendMsg(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Shows the part's report data, a tab per table.
+    ''' </summary>
+    Private Sub ShowReport(ByVal tables As List(Of DataTable))
+        If tables Is Nothing Then Return
+        Using report As New Form With {.Text = PartTitle, .Size = New Drawing.Size(800, 500), .StartPosition = FormStartPosition.CenterParent}
+            Dim pages As New TabControl With {.Dock = DockStyle.Fill}
+            For Each table As DataTable In tables
+                Dim page As New TabPage(table.TableName)
+                page.Controls.Add(New DataGridView With {.Dock = DockStyle.Fill, .DataSource = table, .ReadOnly = True})
+                pages.TabPages.Add(page)
+            Next
+            report.Controls.Add(pages)
+            report.ShowDialog()
+        End Using
     End Sub
 
     ''' <summary>
@@ -156,8 +210,8 @@ Public Class UIGenPart
     End Sub
 
     ''' <summary>
-    ''' The work panel is editable and OK enabled only while a command is open; navigation keys are
-    ''' refused while the record is edited.
+    ''' The work panel, but for its readonly panels, is editable and OK enabled only while a command
+    ''' is open; navigation keys are refused while the record is edited.
     ''' </summary>
     Private Sub SetState(ByVal value As State)
         _state = value
@@ -169,7 +223,9 @@ Public Class UIGenPart
 
     Private Sub SetEditable(ByVal parent As Control, ByVal editable As Boolean)
         For Each c As Control In parent.Controls
-            If TypeOf c Is KryptonTextBox Then
+            If c.Name.StartsWith("readonly") Then
+                SetEditable(c, False)
+            ElseIf TypeOf c Is KryptonTextBox Then
                 DirectCast(c, KryptonTextBox).ReadOnly = Not editable
             ElseIf TypeOf c Is KryptonCheckBox OrElse TypeOf c Is CheckBox Then
                 c.Enabled = editable

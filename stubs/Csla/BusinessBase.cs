@@ -47,7 +47,7 @@ namespace Csla
             _isDirty = true;
             if (!suppressEvent) OnPropertyChanged(string.Empty);
         }
-        protected void MarkClean() { _isDirty = false; }
+        protected void MarkClean() { _isDirty = false; OnPropertyChanged(string.Empty); }
         protected void MarkDeleted() { _isDeleted = true; MarkDirty(); }
         protected void MarkAsChild() { _isChild = true; }
 

@@ -27,7 +27,7 @@ Public Class DOLUI
         ' A blank DOL keeps _DOL set before any record is loaded.
         _DOL = DOL.BlankDOL()
     End Sub
-    Private Sub DOLUI_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DOLUI_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         BindBO()
         UIReset()
     End Sub
@@ -104,7 +104,7 @@ Public Class DOLUI
                     End If
                 Case "Delete"
                     If BOExists() Then
-                        If ConfirmDialog.Confirm(SatResourceProxy.ResStr("Do you want to delete {0}-{1}?"), _DOL.Id, _DOL.Title) = Windows.Forms.DialogResult.OK Then
+                        If ConfirmDialog.Confirm(SatResourceProxy.ResStr("Do you want to delete {0}-{1}?"), _DOL.Id, _DOL.Title) = System.Windows.Forms.DialogResult.OK Then
                             If DeleteBO() Then
                                 DOLInfoList.InvalidateCache()
                                 ' _DOL still holds the deleted record's values, so its Id and
