@@ -71,6 +71,29 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub ThePeriodLinkWritesThePickedPeriodUnlessTheBoxIsReadOnly()
+        Dim box As New KryptonTextBox With {.Text = "2025/011"}
+        Dim link As New PeriodLink With {.PeriodTextBox = box}
+        WhenShown(Of PeriodSelector)(Sub(d)
+                                         Assert.Equal({2025D, 11D}, {d.YearUpDown.Value, d.PeriodUpDown.Value})
+                                         d.PeriodUpDown.Value = 12
+                                         d.DialogResult = DialogResult.OK
+                                     End Sub)
+        Raise(box, "OnKeyDown", New KeyEventArgs(Keys.F5))
+        Assert.Equal("2025/012", box.Text)
+        box.Text = "not a period"
+        WhenShown(Of PeriodSelector)(Sub(d)
+                                         Assert.Equal({CDec(Today.Year), CDec(Today.Month)}, {d.YearUpDown.Value, d.PeriodUpDown.Value})
+                                         d.DialogResult = DialogResult.Cancel
+                                     End Sub)
+        Raise(link.Link, "OnClick", EventArgs.Empty)
+        Assert.Equal("not a period", box.Text)
+        box.ReadOnly = True
+        Raise(box, "OnKeyDown", New KeyEventArgs(Keys.F5))
+        Assert.Equal("not a period", box.Text)
+    End Sub
+
+    <Fact>
     Public Sub TheFolderLinkWritesThePickedFolderUnlessTheBoxIsReadOnly()
         Dim box As New KryptonTextBox With {.Text = IO.Path.GetTempPath}
         Dim link As New FolderLink With {.FolderTextBox = box}
