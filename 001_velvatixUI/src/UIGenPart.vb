@@ -151,7 +151,7 @@ Public Class UIGenPart
             Dim pages As New TabControl With {.Dock = DockStyle.Fill}
             For Each table As DataTable In tables
                 Dim page As New TabPage(table.TableName)
-                page.Controls.Add(New DataGridView With {.Dock = DockStyle.Fill, .DataSource = table, .ReadOnly = True})
+                page.Controls.Add(New DataGridView With {.Dock = DockStyle.Fill, .DataSource = table, .ReadOnly = True, .AllowUserToAddRows = False})
                 pages.TabPages.Add(page)
             Next
             report.Controls.Add(pages)
