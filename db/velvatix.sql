@@ -174,3 +174,18 @@ INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('D0', 'NORTH', 'No
 INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('D0', 'SOUTH', 'South region');
 INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('D1', 'LEGAL', 'Legal');
 GO
+-- Accounts (CA) and the codes of the transaction analyses (T0-T9) that the asset disposal names.
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('CA', '400100', 'Fixed assets');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('CA', '700200', 'Gain or loss on disposal');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('CA', '800900', 'Disposal suspense');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T0', 'T0-01', 'Analysis 0, first code');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T1', 'T1-01', 'Analysis 1, first code');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T2', 'T2-01', 'Analysis 2, first code');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T3', 'T3-01', 'Analysis 3, first code');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T4', 'T4-01', 'Analysis 4, first code');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T5', 'T5-01', 'Analysis 5, first code');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T6', 'T6-01', 'Analysis 6, first code');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T7', 'T7-01', 'Analysis 7, first code');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T8', 'T8-01', 'Analysis 8, first code');
+INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T9', 'T9-01', 'Analysis 9, first code');
+GO

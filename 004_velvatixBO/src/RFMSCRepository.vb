@@ -3,12 +3,20 @@ Imports velvatix.Helper
 Imports velvatix.Helper.Context
 
 ''' <summary>
-''' A store of texts by key in velvatix_RFMSC, under the current ledger and the table code of the
-''' repository; a text may be kept compressed.
+''' A store of texts by key in velvatix_RFMSC, under a ledger and the table code of the repository;
+''' a text may be kept compressed.
 ''' </summary>
 Public Class RFMSCRepository
 
     Private Const COMPRESSED As String = "Z"
+    Private ReadOnly _ledger As String
+
+    ''' <summary>
+    ''' The repository of a ledger, the current one when none is given.
+    ''' </summary>
+    Public Sub New(Optional ByVal ledger As String = Nothing)
+        _ledger = If(ledger, velvatixContext.CurrentLDG)
+    End Sub
 
     ''' <summary>
     ''' The VELVATIX_TB code of the repository's rows.
@@ -25,7 +33,7 @@ Public Class RFMSCRepository
             Using cm As SqlCommand = cn.CreateCommand
                 cm.CommandType = CommandType.StoredProcedure
                 cm.CommandText = "velvatix_RFMSC_InsertUpdate"
-                cm.Parameters.AddWithValue("@VELVATIX_DB", velvatixContext.CurrentLDG)
+                cm.Parameters.AddWithValue("@VELVATIX_DB", _ledger)
                 cm.Parameters.AddWithValue("@VELVATIX_TB", TableCode)
                 cm.Parameters.AddWithValue("@KEY_FIELDS", key)
                 cm.Parameters.AddWithValue("@LOOKUP", If(compress, COMPRESSED, String.Empty))
@@ -73,7 +81,7 @@ Public Class RFMSCRepository
     Private Function NewCommand(ByVal cn As SqlConnection, ByVal statement As String, ByVal key As String) As SqlCommand
         Dim cm As SqlCommand = cn.CreateCommand
         cm.CommandText = statement & " WHERE VELVATIX_DB = @VELVATIX_DB AND VELVATIX_TB = @VELVATIX_TB AND KEY_FIELDS = @KEY_FIELDS"
-        cm.Parameters.AddWithValue("@VELVATIX_DB", velvatixContext.CurrentLDG)
+        cm.Parameters.AddWithValue("@VELVATIX_DB", _ledger)
         cm.Parameters.AddWithValue("@VELVATIX_TB", TableCode)
         cm.Parameters.AddWithValue("@KEY_FIELDS", If(key, String.Empty))
         Return cm

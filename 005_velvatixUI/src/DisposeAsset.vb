@@ -28,6 +28,7 @@ Public Class DisposeAsset
     Private Sub GenerateJrnal_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Keys.F7
+                Me.ValidateChildren()
                 Me.RouteCommand("Run")
 
             Case Keys.Escape

@@ -54,7 +54,7 @@ Public Class MainWindow
                 ChangePartHosting(DirectCast(cmdArgs.BO, UIPart))
                 Return
             End If
-            Dim target As Object = CreateOf(cmdShortCut)
+            Dim target As Object = CreateOf(cmdShortCut, cmdArgs)
             If target Is Nothing Then
                 DisplayMsg(SatResourceProxy.ResStr("The command '{0}' is not available"), cmdShortCut)
                 Return
@@ -77,7 +77,7 @@ Public Class MainWindow
             ElseIf TypeOf target Is Form Then
                 Using dialog As Form = DirectCast(target, Form)
                     If FormClosingHandler IsNot Nothing Then AddHandler dialog.FormClosing, FormClosingHandler
-                    dialog.ShowDialog(Me)
+                    Status.Text = String.Format("{0}: {1}", dialog.Text, dialog.ShowDialog(Me))
                 End Using
             End If
         Catch ex As Exception
@@ -88,7 +88,7 @@ Public Class MainWindow
     ''' <summary>
     ''' An instance of the class that the menu node of the shortcut names, or Nothing.
     ''' </summary>
-    Private Function CreateOf(ByVal cmdShortCut As String) As Object
+    Private Function CreateOf(ByVal cmdShortCut As String, ByVal cmdArgs As velvatixCmdArgs) As Object
         Dim nodes As TreeNode() = Menu.Nodes.Find(cmdShortCut, True)
         If nodes.Length = 0 OrElse String.IsNullOrEmpty(CStr(nodes(0).Tag)) Then Return Nothing
         Dim className As String = CStr(nodes(0).Tag)
@@ -97,7 +97,11 @@ Public Class MainWindow
             Reflection.Assembly.LoadFrom(file)
         Next
         Dim t As Type = AppDomain.CurrentDomain.GetAssemblies.Select(Function(a) a.GetType(className)).FirstOrDefault(Function(x) x IsNot Nothing)
-        Return If(t Is Nothing, Nothing, Activator.CreateInstance(t, True))
+        If t Is Nothing Then Return Nothing
+        ' A class that takes the object it works on gets the command's object, Nothing from the menu.
+        Dim withObject As Reflection.ConstructorInfo = t.GetConstructors.FirstOrDefault(Function(c) c.GetParameters.Length = 1)
+        If withObject IsNot Nothing Then Return withObject.Invoke(New Object() {If(cmdArgs Is Nothing, Nothing, cmdArgs.BO)})
+        Return Activator.CreateInstance(t, True)
     End Function
 
     Private Sub Dock(ByVal part As UIPart)
@@ -183,7 +187,7 @@ Public Class MainWindow
     End Sub
 
     Public Function FindPart(ByVal FunctionName As String, ByVal CmdArgs As velvatixCmdArgs) As UIPart Implements IPartHost.FindPart
-        Dim candidate As UIPart = TryCast(CreateOf(FunctionName), UIPart)
+        Dim candidate As UIPart = TryCast(CreateOf(FunctionName, CmdArgs), UIPart)
         If candidate Is Nothing Then Return Nothing
         candidate._callingArg = CmdArgs
         Dim open As UIPart = _open.FirstOrDefault(Function(p) p.Equals(candidate))
