@@ -86,4 +86,14 @@ Public Module spcExtensions
         Return Regex.Replace(If(name, String.Empty), "(Krypton)?(Label|TextBox|LinkLabel|Link|ComboBox|CheckBox|Button|DateTimePicker)[0-9]*$", String.Empty)
     End Function
 
+    ''' <summary>
+    ''' The object that a BinaryFormatter wrote, from its Base64 text.
+    ''' </summary>
+    <Extension()>
+    Public Function Base64DeSerializer(ByVal data As String) As Object
+        Using stream As New IO.MemoryStream(Convert.FromBase64String(data))
+            Return New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(stream)
+        End Using
+    End Function
+
 End Module
