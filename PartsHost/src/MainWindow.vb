@@ -54,7 +54,7 @@ Public Class MainWindow
                 ChangePartHosting(DirectCast(cmdArgs.BO, UIPart))
                 Return
             End If
-            Dim target As Object = CreateOf(cmdShortCut)
+            Dim target As Object = CreateOf(cmdShortCut, cmdArgs)
             If target Is Nothing Then
                 DisplayMsg(SatResourceProxy.ResStr("The command '{0}' is not available"), cmdShortCut)
                 Return
@@ -88,7 +88,7 @@ Public Class MainWindow
     ''' <summary>
     ''' An instance of the class that the menu node of the shortcut names, or Nothing.
     ''' </summary>
-    Private Function CreateOf(ByVal cmdShortCut As String) As Object
+    Private Function CreateOf(ByVal cmdShortCut As String, ByVal cmdArgs As velvatixCmdArgs) As Object
         Dim nodes As TreeNode() = Menu.Nodes.Find(cmdShortCut, True)
         If nodes.Length = 0 OrElse String.IsNullOrEmpty(CStr(nodes(0).Tag)) Then Return Nothing
         Dim className As String = CStr(nodes(0).Tag)
@@ -97,7 +97,10 @@ Public Class MainWindow
             Reflection.Assembly.LoadFrom(file)
         Next
         Dim t As Type = AppDomain.CurrentDomain.GetAssemblies.Select(Function(a) a.GetType(className)).FirstOrDefault(Function(x) x IsNot Nothing)
-        Return If(t Is Nothing, Nothing, Activator.CreateInstance(t, True))
+        If t Is Nothing Then Return Nothing
+        ' A class that takes the command's arguments gets them in its constructor.
+        If t.GetConstructor({GetType(velvatixCmdArgs)}) IsNot Nothing Then Return Activator.CreateInstance(t, New Object() {cmdArgs})
+        Return Activator.CreateInstance(t, True)
     End Function
 
     Private Sub Dock(ByVal part As UIPart)
@@ -174,6 +177,8 @@ Public Class MainWindow
         _open.Remove(part)
         Dim page As TabPage = TryCast(part.Parent, TabPage)
         If page IsNot Nothing Then
+            ' Mono's TabControl fails when the page that has the focus goes: the menu takes it first.
+            If page.ContainsFocus Then Menu.Focus()
             Parts.TabPages.Remove(page)
         ElseIf part.FindForm IsNot Nothing AndAlso part.FindForm IsNot Me Then
             Dim window As Form = part.FindForm
@@ -183,7 +188,7 @@ Public Class MainWindow
     End Sub
 
     Public Function FindPart(ByVal FunctionName As String, ByVal CmdArgs As velvatixCmdArgs) As UIPart Implements IPartHost.FindPart
-        Dim candidate As UIPart = TryCast(CreateOf(FunctionName), UIPart)
+        Dim candidate As UIPart = TryCast(CreateOf(FunctionName, CmdArgs), UIPart)
         If candidate Is Nothing Then Return Nothing
         candidate._callingArg = CmdArgs
         Dim open As UIPart = _open.FirstOrDefault(Function(p) p.Equals(candidate))

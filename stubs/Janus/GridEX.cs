@@ -370,11 +370,16 @@ namespace Janus.Windows.GridEX
 
         #region Layout
 
-        /// <summary>Writes the RootTable's columns (key, caption, field, visibility, width, position,
-        /// format...) to the stream as XML. The stream stays open.</summary>
+        /// <summary>Writes the grid's settings that the DataGridView applies and the RootTable's columns
+        /// (key, caption, field, visibility, width, position, format...) to the stream as XML. The
+        /// stream stays open.</summary>
         public void SaveLayoutFile(Stream stream)
         {
-            var root = new XElement("GridEXLayout", new XAttribute("Version", 1));
+            var root = new XElement("GridEXLayout", new XAttribute("Version", 1),
+                new XAttribute("AllowEdit", allowEdit), new XAttribute("AllowAddNew", allowAddNew),
+                new XAttribute("AllowDelete", allowDelete), new XAttribute("SelectionMode", selectionMode),
+                new XAttribute("GridLines", gridLines), new XAttribute("AlternatingColors", alternatingColors),
+                new XAttribute("RecordNavigator", recordNavigator));
             if (rootTable != null)
             {
                 var table = new XElement("RootTable",
@@ -398,13 +403,20 @@ namespace Janus.Windows.GridEX
             new XDocument(root).Save(stream);
         }
 
-        /// <summary>Reads a layout written by SaveLayoutFile and makes it the RootTable. Throws when the
-        /// stream holds no such layout.</summary>
+        /// <summary>Reads a layout written by SaveLayoutFile: its settings, and its columns as the
+        /// RootTable. Throws when the stream holds no such layout.</summary>
         public void LoadLayoutFile(Stream stream)
         {
             var root = XDocument.Load(stream).Root;
             var t = root?.Name == "GridEXLayout" ? root.Element("RootTable") : null;
             if (t == null) throw new InvalidDataException("The stream holds no grid layout.");
+            allowEdit = ParseEnum((string)root.Attribute("AllowEdit"), allowEdit);
+            allowAddNew = ParseEnum((string)root.Attribute("AllowAddNew"), allowAddNew);
+            allowDelete = ParseEnum((string)root.Attribute("AllowDelete"), allowDelete);
+            selectionMode = ParseEnum((string)root.Attribute("SelectionMode"), selectionMode);
+            gridLines = ParseEnum((string)root.Attribute("GridLines"), gridLines);
+            alternatingColors = (bool?)root.Attribute("AlternatingColors") ?? alternatingColors;
+            recordNavigator = (bool?)root.Attribute("RecordNavigator") ?? recordNavigator;
             var table = new GridEXTable { Key = (string)t.Attribute("Key") ?? string.Empty };
             table.HeaderLines = (int?)t.Attribute("HeaderLines") ?? 1;
             var positions = new System.Collections.Generic.Dictionary<GridEXColumn, int>();
@@ -465,6 +477,16 @@ namespace Janus.Windows.GridEX
         /// <summary>True fits the columns to the grid's width.</summary>
         public bool ColumnAutoResize { get { return columnAutoResize; } set { columnAutoResize = value; ApplyLook(); } }
         public InheritableBoolean RowHeaders { get { return rowHeaders; } set { rowHeaders = value; ApplyLook(); } }
+
+        /// <summary>Named filters the user may pick; held, as the stand-in filters no rows.</summary>
+        [Browsable(false)]
+        public System.Collections.Generic.List<GridEXStoredFilter> StoredFilters { get; } = new System.Collections.Generic.List<GridEXStoredFilter>();
+
+        /// <summary>Drops the filter condition of the RootTable.</summary>
+        public void RemoveFilters()
+        {
+            if (rootTable != null) rootTable.FilterCondition = null;
+        }
 
         // Held only: a DataGridView has no grouping, card view, filter row, total row or themes.
         public ThemedArea ThemedAreas { get; set; } = ThemedArea.All;

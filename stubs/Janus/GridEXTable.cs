@@ -1,4 +1,4 @@
-// Stand-in for Janus GridEX written for this project: the table (RootTable) and its columns.
+// Stand-in for Janus GridEX written for this project: the table (RootTable), its columns and filters.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -31,6 +31,9 @@ namespace Janus.Windows.GridEX
             get { return headerLines; }
             set { headerLines = value; GridEX?.ApplyLook(); }
         }
+
+        /// <summary>The filter on the rows; held, as the stand-in filters no rows.</summary>
+        public GridEXFilterCondition FilterCondition { get; set; }
 
         internal void ColumnsChanged() => GridEX?.BuildColumns();
 
@@ -225,5 +228,24 @@ namespace Janus.Windows.GridEX
         public IEnumerator<GridEXColumn> GetEnumerator() => items.GetEnumerator();
 
         IEnumerator IEnumerable.GetEnumerator() => items.GetEnumerator();
+    }
+
+    /// <summary>A condition on the rows; held, as the stand-in filters no rows.</summary>
+    public class GridEXFilterCondition
+    {
+    }
+
+    /// <summary>A filter condition under a name the user picks it by; no condition shows every row.</summary>
+    public class GridEXStoredFilter
+    {
+        public GridEXStoredFilter(string name, GridEXFilterCondition filterCondition)
+        {
+            Name = name ?? string.Empty;
+            FilterCondition = filterCondition;
+        }
+
+        public string Name { get; }
+
+        public GridEXFilterCondition FilterCondition { get; }
     }
 }
