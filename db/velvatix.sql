@@ -189,3 +189,19 @@ INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T7', 'T7-01', 'An
 INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T8', 'T8-01', 'Analysis 8, first code');
 INSERT INTO velvatix_LINKSOURCE (SOURCE, CODE, DESCR) VALUES ('T9', 'T9-01', 'Analysis 9, first code');
 GO
+-- The workflow queue: the work items, WIT_STATUS as the workflow left them (DONE, REJECT, or a
+-- step still open); WIT_DATE yyyyMMdd.
+CREATE TABLE velvatix_WFI (
+    WIT_ID INTEGER NOT NULL PRIMARY KEY,
+    WIT_REF NVARCHAR(30) NOT NULL,
+    WIT_DESC NVARCHAR(100) NOT NULL,
+    WIT_USER NVARCHAR(5) NOT NULL,
+    WIT_DATE NVARCHAR(8) NOT NULL,
+    WIT_STATUS NVARCHAR(10) NOT NULL
+)
+GO
+INSERT INTO velvatix_WFI (WIT_ID, WIT_REF, WIT_DESC, WIT_USER, WIT_DATE, WIT_STATUS) VALUES (1, 'PROF-0001', 'Approve the proforma invoice', 'USR', '20260105', 'DONE');
+INSERT INTO velvatix_WFI (WIT_ID, WIT_REF, WIT_DESC, WIT_USER, WIT_DATE, WIT_STATUS) VALUES (2, 'PROF-0002', 'Approve the proforma invoice', 'USR', '20260106', 'REJECT');
+INSERT INTO velvatix_WFI (WIT_ID, WIT_REF, WIT_DESC, WIT_USER, WIT_DATE, WIT_STATUS) VALUES (3, 'INV-0107', 'Check the sales invoice', 'USR', '20260107', 'PENDING');
+INSERT INTO velvatix_WFI (WIT_ID, WIT_REF, WIT_DESC, WIT_USER, WIT_DATE, WIT_STATUS) VALUES (4, 'CJ-0042', 'Post the cash journal', 'USR', '20260108', 'OPEN');
+GO

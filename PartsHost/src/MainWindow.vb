@@ -98,6 +98,8 @@ Public Class MainWindow
         Next
         Dim t As Type = AppDomain.CurrentDomain.GetAssemblies.Select(Function(a) a.GetType(className)).FirstOrDefault(Function(x) x IsNot Nothing)
         If t Is Nothing Then Return Nothing
+        ' A class that takes the command's arguments gets them in its constructor.
+        If t.GetConstructor({GetType(velvatixCmdArgs)}) IsNot Nothing Then Return Activator.CreateInstance(t, New Object() {cmdArgs})
         ' A class that takes the object it works on gets the command's object, Nothing from the menu.
         Dim withObject As Reflection.ConstructorInfo = t.GetConstructors.FirstOrDefault(Function(c) c.GetParameters.Length = 1)
         If withObject IsNot Nothing Then Return withObject.Invoke(New Object() {If(cmdArgs Is Nothing, Nothing, cmdArgs.BO)})
@@ -178,6 +180,8 @@ Public Class MainWindow
         _open.Remove(part)
         Dim page As TabPage = TryCast(part.Parent, TabPage)
         If page IsNot Nothing Then
+            ' Mono's TabControl fails when the page that has the focus goes: the menu takes it first.
+            If page.ContainsFocus Then Menu.Focus()
             Parts.TabPages.Remove(page)
         ElseIf part.FindForm IsNot Nothing AndAlso part.FindForm IsNot Me Then
             Dim window As Form = part.FindForm
