@@ -123,7 +123,6 @@ Friend Class velvatixIdentity
         pDirectoryEntry = Nothing
         If String.IsNullOrEmpty(pass) Then Return False
         Dim directoryEntry As New System.DirectoryServices.DirectoryEntry(path, user, pass, System.DirectoryServices.AuthenticationTypes.ServerBind)
-        Dim o As Object = directoryEntry.NativeObject
         Dim ds As New System.DirectoryServices.DirectorySearcher(directoryEntry)
         Dim _serachresult As System.DirectoryServices.SearchResult
         _serachresult = ds.FindOne()
@@ -181,7 +180,6 @@ Friend Class velvatixIdentity
         Dim rs As System.DirectoryServices.SearchResult
 
         Try
-            o = dirEntry.NativeObject
 
             srch = New System.DirectoryServices.DirectorySearcher(dirEntry)
             srch.Filter = "(SAMAccountName=" & EscapeLdapFilterValue(username) & ")"

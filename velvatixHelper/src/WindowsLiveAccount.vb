@@ -1,3 +1,4 @@
+Imports System.Configuration
 Imports System.Net
 Imports System.Text.RegularExpressions
 
@@ -7,7 +8,7 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Public Class WindowsLiveAccount
 
-    Public Const ProfileUrl As String = "https://apis.live.net/v5.0/me?access_token={0}"
+    Public Const ProfilePath As String = "/v5.0/me?access_token={0}"
 
     Public name As String
     Private _account As String
@@ -16,7 +17,7 @@ Public Class WindowsLiveAccount
         Dim profile As String
         Using client As New WebClient
             client.Encoding = Text.Encoding.UTF8
-            profile = client.DownloadString(String.Format(ProfileUrl, Uri.EscapeDataString(access_token)))
+            profile = client.DownloadString(ProfileServer() & String.Format(ProfilePath, Uri.EscapeDataString(access_token)))
         End Using
         Dim result As New WindowsLiveAccount
         result.name = JsonValue(profile, "name")
@@ -29,6 +30,13 @@ Public Class WindowsLiveAccount
     ''' </summary>
     Public Function GetAccount() As String
         Return If(_account, String.Empty)
+    End Function
+
+    ''' <summary>
+    ''' The account service's address and port, from the setting WindowsLiveServer.
+    ''' </summary>
+    Private Shared Function ProfileServer() As String
+        Return If(ConfigurationManager.AppSettings("WindowsLiveServer"), "https://apis.live.net").TrimEnd("/"c)
     End Function
 
     Private Shared Function JsonValue(ByVal json As String, ByVal key As String) As String

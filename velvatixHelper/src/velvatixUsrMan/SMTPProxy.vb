@@ -1,3 +1,4 @@
+Imports System.Configuration
 Imports System.Net
 Imports System.Net.Mail
 
@@ -16,8 +17,13 @@ Namespace velvatixUsrMan.Mail
             If authenticate Then _client.Credentials = New NetworkCredential(user, password)
         End Sub
 
+        ''' <summary>
+        ''' Gmail's server, port and TLS come from the settings GMailSmtpServer, GMailSmtpPort and GMailSmtpSsl.
+        ''' </summary>
         Public Shared Function GetGMailProxy(ByVal user As String, ByVal password As String) As SMTPProxy
-            Return New SMTPProxy("smtp.gmail.com", 587, user, password, True, True)
+            Dim settings = ConfigurationManager.AppSettings
+            Return New SMTPProxy(If(settings("GMailSmtpServer"), "smtp.gmail.com"), CInt(If(settings("GMailSmtpPort"), "587")),
+                                 user, password, CBool(If(settings("GMailSmtpSsl"), "True")), True)
         End Function
 
         Public Shared Function GetSMTPProxy(ByVal server As String, ByVal port As Integer, ByVal user As String, ByVal password As String, ByVal ssl As Boolean, ByVal authenticate As Boolean) As SMTPProxy
