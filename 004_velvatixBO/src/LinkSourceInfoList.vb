@@ -15,14 +15,6 @@ Public Class LinkSourceInfoList
         Return DataPortal.Fetch(Of LinkSourceInfoList)(New Criteria(source))
     End Function
 
-    ''' <summary>
-    ''' The description of the code, or an empty string when the source has no such code.
-    ''' </summary>
-    Public Function GetDescription(ByVal code As String) As String
-        Dim info As LinkSourceInfo = Me.FirstOrDefault(Function(i) i.Code = code)
-        Return If(info Is Nothing, String.Empty, info.Description)
-    End Function
-
     Private Sub New()
     End Sub
 

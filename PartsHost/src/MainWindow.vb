@@ -61,13 +61,13 @@ Public Class MainWindow
             End If
             If TypeOf target Is UIPart Then
                 Dim part As UIPart = DirectCast(target, UIPart)
-                Dim open As UIPart = FindPart(cmdShortCut, cmdArgs)
+                part._callingArg = cmdArgs
+                Dim open As UIPart = OpenPartEqualTo(part)
                 If open IsNot Nothing Then
                     part.Dispose()
                     ShowPart(open)
                     Return
                 End If
-                part._callingArg = cmdArgs
                 part.WireUpTo(Me)
                 Select Case If(cmdArgs Is Nothing, 0, cmdArgs._window)
                     Case 1 : Float(part, FormClosingHandler)
@@ -194,9 +194,16 @@ Public Class MainWindow
         Dim candidate As UIPart = TryCast(CreateOf(FunctionName, CmdArgs), UIPart)
         If candidate Is Nothing Then Return Nothing
         candidate._callingArg = CmdArgs
-        Dim open As UIPart = _open.FirstOrDefault(Function(p) p.Equals(candidate))
+        Dim open As UIPart = OpenPartEqualTo(candidate)
         candidate.Dispose()
         Return open
+    End Function
+
+    ''' <summary>
+    ''' The open part that equals the one asked for, or Nothing.
+    ''' </summary>
+    Private Function OpenPartEqualTo(ByVal part As UIPart) As UIPart
+        Return _open.FirstOrDefault(Function(p) p.Equals(part))
     End Function
 
 End Class
