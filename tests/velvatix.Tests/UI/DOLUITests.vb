@@ -85,35 +85,43 @@ Public Class DOLUITests
     End Sub
 
     <Fact>
-    Public Sub TheLinkedDocumentOpens()
+    Public Sub TheLinkedDocumentOpensWithTheDesktopOpener()
         Assert.True(LoginAs("USR", "velvatix"))
         Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath, "velvatix-doc-" & Guid.NewGuid.ToString("N"))).FullName
-        Dim document As String = Path.Combine(folder, "open.sh")
+        Dim document As String = Path.Combine(folder, "doc 9.txt")
         Dim opened As String = Path.Combine(folder, "opened")
-        File.WriteAllText(document, "#!/bin/sh" & vbLf & "touch '" & opened & "'" & vbLf)
-        Process.Start("chmod", "+x " & document).WaitForExit()
+        File.WriteAllText(document, "lease")
+        File.WriteAllText(Path.Combine(folder, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > '" & opened & "'" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(folder, "xdg-open") & """").WaitForExit()
         Using cn As New SqlConnection(velvatix.Helper.Database.LanletecConnection)
             cn.Open()
             Using cm As SqlCommand = cn.CreateCommand
-                cm.CommandText = "INSERT INTO velvatix_DOC (DOC_ID, TITLE, SOFT_COPY) VALUES ('DOC9', 'Script', @SOFT_COPY)"
+                cm.CommandText = "INSERT INTO velvatix_DOC (DOC_ID, TITLE, SOFT_COPY) VALUES ('DOC9', 'Text', @SOFT_COPY)"
                 cm.Parameters.AddWithValue("@SOFT_COPY", document)
                 cm.ExecuteNonQuery()
             End Using
         End Using
         DOCInfoList.InvalidateCache()
-        Using screen As DOLUI = Open(New RecordingHost)
-            Run(screen, "Create")
-            Type(screen.DocIdTextBox, "DOC9")
-            screen.btnOK.PerformClick()
-            Assert.True(screen.btnView.Enabled)
-            screen.btnView.PerformClick()
-            Dim waited As Integer
-            While Not File.Exists(opened) AndAlso waited < 100
-                Threading.Thread.Sleep(100)
-                waited += 1
-            End While
-            Assert.True(File.Exists(opened))
-        End Using
+        Dim path0 As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", folder & ":" & path0)
+        Dim host As New RecordingHost
+        Try
+            Using screen As DOLUI = Open(host)
+                Run(screen, "Create")
+                Type(screen.DocIdTextBox, "DOC9")
+                screen.btnOK.PerformClick()
+                Run(screen, "Document")
+                Dim waited As Integer
+                While Not File.Exists(opened) AndAlso waited < 100
+                    Threading.Thread.Sleep(100)
+                    waited += 1
+                End While
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("PATH", path0)
+        End Try
+        Assert.Empty(host.Messages)
+        Assert.Equal(document, File.ReadAllText(opened))
         velvatix.UsrMan.velvatixPrincipal.Logout()
     End Sub
 
