@@ -48,6 +48,7 @@ Public Class UISheet
     Private Sub UISheet_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         If DesignMode Then Return
         ActionBar1.ShowCommands(MyCommands(), Me)
+        AddHandler GridEX1.KeyDown, AddressOf KeyDownHandler
         BindBO()
     End Sub
 

@@ -61,6 +61,11 @@ Public Class MainWindow
             End If
             If TypeOf target Is UIPart Then
                 Dim part As UIPart = DirectCast(target, UIPart)
+                If Not part.isPermited() Then
+                    DisplayMsg(SatResourceProxy.ResStr("You may not use {0}"), part.PartTitle)
+                    part.Dispose()
+                    Return
+                End If
                 part._callingArg = cmdArgs
                 Dim open As UIPart = OpenPartEqualTo(part)
                 If open IsNot Nothing Then

@@ -1,15 +1,27 @@
 Imports System.Windows.Forms
 Imports velvatix.PartsHost
 Imports velvatix.UI
+Imports velvatix.UsrMan
 
 ''' <summary>
-''' The parts host opens, reuses and closes the parts of its menu and shows their messages.
+''' The parts host opens, reuses and closes the parts of its menu that the user may use, and shows
+''' their messages.
 ''' </summary>
+<Collection("Database")>
 Public Class MainWindowTests
+    Implements IDisposable
 
     Private Const Menu As String = "<menu description='velvatix'><group description='Parts'>" &
         "<item description='A part' cmd='PART' tag='velvatix.UI.UIPart'/>" &
         "<item description='About' cmd='About' tag='velvatix.UI.infoDialog'/></group></menu>"
+
+    Public Sub New()
+        Assert.True(LoginAs("USR", "velvatix"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        velvatixPrincipal.Logout()
+    End Sub
 
     <Fact>
     Public Sub APartOpensFromItsShortcutOnceAndClosesOnExit()
@@ -59,6 +71,31 @@ Public Class MainWindowTests
             WhenShown(Of Form)(Sub(box) box.Close())
             host.LaunchCmd("NOPE", Nothing)
             Assert.Equal("The command 'NOPE' is not available", host.Status.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub APartTheUserMayNotUseIsRefused()
+        Assert.True(LoginAs("VELVATIX", SuperUserPassword))
+        Dim group As OG = OG.NewOG("NR")
+        group.RoleName = "No rights"
+        group.Save()
+        Dim rights As OP = OP.NewOP("NR", "***")
+        rights.OPDATA = New String("N"c, 81)
+        rights.DefaultPermission = "N"
+        rights.Save()
+        Dim user As OD = OD.NewOD("NR1")
+        user.Name = "No rights"
+        user.RoleId = "NR"
+        user.Password = "pw"
+        user.Save()
+        Assert.True(LoginAs("NR1", "pw"))
+        Using host As New MainWindow(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Menu.xml")))
+            host.Show()
+            WhenShown(Of Form)(Sub(box) box.Close())
+            host.LaunchCmd("WFIQ", Nothing)
+            Assert.Equal("You may not use Work items", host.Status.Text)
+            Assert.Equal(0, host.Parts.TabPages.Count)
         End Using
     End Sub
 

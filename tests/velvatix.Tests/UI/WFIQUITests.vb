@@ -83,6 +83,25 @@ Public Class WFIQUITests
     End Sub
 
     <Fact>
+    Public Sub F1OnTheGridAsksForHelpOnTheCurrentColumn()
+        Queue("DONE")
+        Assert.True(LoginAs("USR", "velvatix"))
+        Using host As New MainWindow(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Menu.xml")))
+            host.Show()
+            host.LaunchCmd("WFIQ", Nothing)
+            Dim screen As WFIQUI = DirectCast(host.OpenParts.Single, WFIQUI)
+            Dim recorder As New RecordingHost
+            screen.WireUpTo(recorder)
+            screen.GridEX1.Select()
+            screen.GridEX1.CurrentColumn = screen.GridEX1.RootTable.Columns("WitRef")
+            Raise(screen.GridEX1, "OnKeyDown", New KeyEventArgs(Keys.F1))
+            Assert.Equal({"Help"}, recorder.Commands)
+            Assert.Equal("WFIQUI.WitRef", recorder.Args.Single.ID)
+        End Using
+        velvatixPrincipal.Logout()
+    End Sub
+
+    <Fact>
     Public Sub ExamineConstructsTheSelectedItemAndWithNoneAsksForOne()
         Queue("DONE", "REJECT")
         Assert.True(LoginAs("USR", "velvatix"))
