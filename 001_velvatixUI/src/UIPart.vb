@@ -481,16 +481,16 @@ Public Class UIPart
     Protected Overridable Function GetImage_ByStatus(ByVal pStatus As String) As System.Drawing.Image
         Select Case pStatus
             Case "Sent", "Blue"
-                If img1 Is Nothing Then img1 = SatResourceProxy.ResImg("miniBlue", StatusImages.Square(Color.Blue))
+                If img1 Is Nothing Then img1 = SatResourceProxy.ResImg("miniBlue", Nothing)
                 Return img1
             Case "Green"
-                If img2 Is Nothing Then img2 = SatResourceProxy.ResImg("miniGreen", StatusImages.Square(Color.Green))
+                If img2 Is Nothing Then img2 = SatResourceProxy.ResImg("miniGreen", Nothing)
                 Return img2
             Case "Red"
-                If img3 Is Nothing Then img3 = SatResourceProxy.ResImg("miniRed", StatusImages.Square(Color.Red))
+                If img3 Is Nothing Then img3 = SatResourceProxy.ResImg("miniRed", Nothing)
                 Return img3
             Case "Pending", "Yellow"
-                If img4 Is Nothing Then img4 = SatResourceProxy.ResImg("miniYellow", StatusImages.Square(Color.Yellow))
+                If img4 Is Nothing Then img4 = SatResourceProxy.ResImg("miniYellow", Nothing)
                 Return img4
             Case "NoFlag"
                 If img5 Is Nothing Then img5 = SatResourceProxy.ResImg("miniNoFlag", Nothing)
@@ -505,7 +505,7 @@ Public Class UIPart
                 If img8 Is Nothing Then img8 = SatResourceProxy.ResImg("miniImportant", Nothing)
                 Return img8
             Case Else
-                If img9 Is Nothing Then img9 = SatResourceProxy.ResImg("miniWhite", StatusImages.Square(Color.White))
+                If img9 Is Nothing Then img9 = SatResourceProxy.ResImg("miniWhite", Nothing)
                 Return img9
         End Select
     End Function

@@ -108,16 +108,8 @@ Public Class DA
 
 #Region " Factory Methods "
 
-    Public Shared Function BlankDA() As DA
-        Return New DA()
-    End Function
-
     Public Shared Function NewDA(ByVal dagId As String) As DA
         Return DataPortal.Create(Of DA)(New Criteria(dagId))
-    End Function
-
-    Public Shared Function NewBO(ByVal dagId As String) As DA
-        Return NewDA(dagId)
     End Function
 
     Public Shared Function GetDA(ByVal dagId As String) As DA

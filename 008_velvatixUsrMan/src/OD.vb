@@ -375,6 +375,7 @@ Imports Velvatix.Helper.Context
     ExceptionThower.BusinessRuleStop(SatResourceProxy.ResStr("Cannot delete super user"))
    End If
    CSLA.DataPortal.Delete(New Criteria(userId))
+   ODInfoList.InvalidateCache()
   End Sub
 
   Public Overloads Overrides Function Save() As OD

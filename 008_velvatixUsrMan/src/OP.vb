@@ -243,7 +243,7 @@ Public ReadOnly Property Dtb() As String
     Public Shared Sub DeleteOP(ByVal roleId As String, ByVal dtb As String)
         ' Removes every POP row under the key, including any continuation row.
         DataPortal.Delete(New Criteria(roleId, dtb))
-
+        OPInfoList.InvalidateCache()
     End Sub
 
     ''' <summary>

@@ -21,14 +21,9 @@ Public Class MainWindow
         Dim split As New SplitContainer With {.Dock = DockStyle.Fill}
         split.Panel1.Controls.Add(Menu)
         split.Panel2.Controls.Add(Parts)
-        Dim bar As New MenuStrip
-        Dim help As New ToolStripMenuItem(SatResourceProxy.ResStr("Help"))
-        help.DropDownItems.Add(SatResourceProxy.ResStr("About velvatix"), Nothing, Sub() LaunchCmd("About", Nothing))
-        bar.Items.Add(help)
         Dim strip As New StatusStrip
         strip.Items.Add(Status)
-        Controls.AddRange(New Control() {split, bar, strip})
-        MainMenuStrip = bar
+        Controls.AddRange(New Control() {split, strip})
         split.SplitterDistance = 220
         Tree.LoadTreeXMLText(Menu, menuXml)
         AddHandler Menu.NodeMouseDoubleClick, Sub(s, e) LaunchNode(e.Node)
@@ -42,7 +37,7 @@ Public Class MainWindow
     ''' <summary>
     ''' The parts that are open, docked or floating.
     ''' </summary>
-    Public ReadOnly Property OpenParts() As IList(Of UIPart)
+    Friend ReadOnly Property OpenParts() As IList(Of UIPart)
         Get
             Return _open.AsReadOnly
         End Get

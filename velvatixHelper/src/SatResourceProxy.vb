@@ -19,10 +19,11 @@ Public Module SatResourceProxy
     End Function
 
     ''' <summary>
-    ''' The program ships no images: the default is given back.
+    ''' The image embedded beside the texts under the key (the status squares), else the default.
     ''' </summary>
     Public Function ResImg(ByVal key As String, ByVal defaultImage As Image) As Image
-        Return defaultImage
+        Dim s As Stream = GetType(velvatixCmdArgs).Assembly.GetManifestResourceStream("velvatix.Helper." & key & ".png")
+        Return If(s Is Nothing, defaultImage, Image.FromStream(s))
     End Function
 
     Public Function ResIco(ByVal key As String) As Icon

@@ -9,7 +9,7 @@ Public Class TextLogger
     Private Shared ReadOnly _buffer As New StringBuilder
     Private Shared ReadOnly _lock As New Object
 
-    Public Shared ReadOnly Property LogFile() As String
+    Private Shared ReadOnly Property LogFile() As String
         Get
             Return Path.Combine(Path.GetTempPath(), "velvatix.log")
         End Get

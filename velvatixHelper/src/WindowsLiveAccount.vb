@@ -8,7 +8,7 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Public Class WindowsLiveAccount
 
-    Public Const ProfilePath As String = "/v5.0/me?access_token={0}"
+    Private Const ProfilePath As String = "/v5.0/me?access_token={0}"
 
     Public name As String
     Private _account As String

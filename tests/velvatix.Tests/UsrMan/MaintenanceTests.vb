@@ -26,7 +26,6 @@ Public Class MaintenanceTests
         Assert.Equal(2, ODInfoList.TransferOut("MU1", "MU2", file))
         Assert.Contains("mu1@example.org", IO.File.ReadAllText(file))
         OD.DeleteOD("MU2")
-        ODInfoList.InvalidateCache()
         Assert.False(OD.Exists("MU2"))
         Assert.True(OD.Exists("MU1"))
     End Sub
@@ -68,7 +67,6 @@ Public Class MaintenanceTests
         rights.CloneOP("MR2", "***").Save()
         Assert.Equal(record, OP.GetBO("MR2:***").OPDATA)
         OP.DeleteOP("MR2", "***")
-        OPInfoList.InvalidateCache()
         Assert.False(OP.Exists("MR2:***"))
     End Sub
 
