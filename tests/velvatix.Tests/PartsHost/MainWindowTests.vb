@@ -74,6 +74,52 @@ Public Class MainWindowTests
         End Using
     End Sub
 
+    <Theory>
+    <InlineData("DOL", "Document Links", True)>
+    <InlineData("RED", "Real-Estate Definition", True)>
+    <InlineData("WFIQ", "Work items", True)>
+    <InlineData("EMP", "Employee", True)>
+    <InlineData("DI", "Dispose Assets", False)>
+    <InlineData("About", "About", False)>
+    Public Sub TheMenuOpensEachScreenUnderItsTitle(ByVal cmd As String, ByVal title As String, ByVal docked As Boolean)
+        Using host As New MainWindow(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Menu.xml")))
+            host.Show()
+            host.Menu.SelectedNode = host.Menu.Nodes.Find(cmd, True).Single
+            If docked Then
+                Raise(host.Menu, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                Assert.Equal(title, host.Parts.SelectedTab.Text)
+                host.OpenParts.Single.btnClose.PerformClick()
+                Assert.Equal(0, host.Parts.TabPages.Count)
+            Else
+                WhenShown(Of Form)(Sub(dialog) dialog.Close())
+                Raise(host.Menu, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                Assert.Equal(title & ": Cancel", host.Status.Text)
+            End If
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheLoginDialogStaysOpenOnAWrongPasswordAndClosesWithOKOnTheRightOne()
+        velvatixPrincipal.Logout()
+        Dim message As String = Nothing, password As String = Nothing, stayed As Boolean
+        Using login As New LoginDialog
+            WhenShown(Of LoginDialog)(Sub(d)
+                                          d.UserText.Text = "USR"
+                                          d.PasswordText.Text = "wrong"
+                                          d.AcceptButton.PerformClick()
+                                          stayed = d.Visible
+                                          message = d.MessageLabel.Text
+                                          password = d.PasswordText.Text
+                                          d.PasswordText.Text = "velvatix"
+                                          d.AcceptButton.PerformClick()
+                                      End Sub)
+            Assert.Equal(DialogResult.OK, login.ShowDialog())
+        End Using
+        Assert.True(stayed)
+        Assert.Equal("Wrong user or password", message)
+        Assert.Equal(String.Empty, password)
+    End Sub
+
     <Fact>
     Public Sub APartTheUserMayNotUseIsRefused()
         Assert.True(LoginAs("VELVATIX", SuperUserPassword))

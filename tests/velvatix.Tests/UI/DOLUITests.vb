@@ -126,6 +126,30 @@ Public Class DOLUITests
     End Sub
 
     <Fact>
+    Public Sub TheReportShowsEveryLinkWithItsDocumentsTitle()
+        Assert.True(LoginAs("USR", "velvatix"))
+        Dim link As DOL = DOL.NewDOL(False)
+        link.DocId = "DOC1"
+        link = link.Save()
+        Dim report As DataTable = Nothing
+        Using screen As DOLUI = Open(New RecordingHost)
+            WhenShown(Of Form)(Sub(d)
+                                   report = DirectCast(d.Controls.OfType(Of TabControl).Single.TabPages(0).Controls.OfType(Of DataGridView).Single.DataSource, DataTable)
+                                   d.Close()
+                               End Sub)
+            Run(screen, "Report")
+        End Using
+        Dim stored As Integer
+        Using cn As New SqlConnection(velvatix.Helper.Database.LanletecConnection), cm As New SqlCommand("SELECT COUNT(*) FROM velvatix_DOL", cn)
+            cn.Open()
+            stored = CInt(cm.ExecuteScalar)
+        End Using
+        Assert.Equal(stored, report.Rows.Count)
+        Assert.Equal("Lease contract", report.Select("Id = " & link.Id).Single()("Title"))
+        velvatix.UsrMan.velvatixPrincipal.Logout()
+    End Sub
+
+    <Fact>
     Public Sub LinksAreImportedFromATransferFile()
         Assert.True(LoginAs("USR", "velvatix"))
         Dim stored As DOL = DOL.NewDOL(False)

@@ -3,7 +3,7 @@ Imports ComponentFactory.Krypton.Toolkit
 Imports velvatix.UI
 
 ''' <summary>
-''' The toolbar menu, the About box, the properties dialog and the picker links.
+''' The toolbar menu, the About box and the picker links.
 ''' </summary>
 Public Class DialogTests
 
@@ -14,17 +14,22 @@ Public Class DialogTests
         Dim separator As New ToolStripSeparator
         strip.Items.AddRange({button, separator})
         Dim menu As New ToolBarContextMenu With {.Target = strip}
-        menu.cmSmallButton.PerformClick()
-        Assert.Equal(ToolStripItemImageScaling.SizeToFit, button.ImageScaling)
-        menu.cmPicAbove.PerformClick()
-        Assert.Equal(TextImageRelation.ImageAboveText, button.TextImageRelation)
-        Assert.Equal("cmPicAbove", ActionBar._ActionBarMode)
-        menu.cmPicOnly.PerformClick()
-        Assert.Equal(ToolStripItemDisplayStyle.Image, button.DisplayStyle)
-        Assert.Equal(ToolStripItemImageScaling.None, button.ImageScaling)
-        menu.cmTextOnly.PerformClick()
-        Assert.Equal(ToolStripItemDisplayStyle.Text, button.DisplayStyle)
-        Assert.Equal("cmSmallButton", ActionBar._ActionBarSize)
+        Try
+            menu.cmSmallButton.PerformClick()
+            Assert.Equal(ToolStripItemImageScaling.SizeToFit, button.ImageScaling)
+            menu.cmPicAbove.PerformClick()
+            Assert.Equal(TextImageRelation.ImageAboveText, button.TextImageRelation)
+            Assert.Equal("cmPicAbove", ActionBar._ActionBarMode)
+            menu.cmPicOnly.PerformClick()
+            Assert.Equal(ToolStripItemDisplayStyle.Image, button.DisplayStyle)
+            Assert.Equal(ToolStripItemImageScaling.None, button.ImageScaling)
+            menu.cmTextOnly.PerformClick()
+            Assert.Equal(ToolStripItemDisplayStyle.Text, button.DisplayStyle)
+            Assert.Equal("cmSmallButton", ActionBar._ActionBarSize)
+        Finally
+            ActionBar._ActionBarSize = String.Empty
+            ActionBar._ActionBarMode = String.Empty
+        End Try
     End Sub
 
     <Fact>
@@ -36,19 +41,6 @@ Public Class DialogTests
             Assert.Matches("Available Memory/Total Physical Memory:  [0-9,.]+/[0-9,.]+", about.txtEnviromentInfo.Text)
             Assert.Equal("Serial 42", about.txtSerialization.Text)
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub ThePropertiesDialogEditsTheObject()
-        Dim target As New TextBox With {.Text = "before"}
-        WhenShown(Of PropertiesDialog)(Sub(d)
-                                           Assert.Same(target, d.PropertyGrid1.SelectedObject)
-                                           Assert.Equal("Header", d.Text)
-                                           System.ComponentModel.TypeDescriptor.GetProperties(target)("Text").SetValue(target, "after")
-                                           d.Close()
-                                       End Sub)
-        PropertiesDialog.ShowPropertiesOf(CObj(target), "Header")
-        Assert.Equal("after", target.Text)
     End Sub
 
     <Fact>

@@ -2,11 +2,12 @@ Imports System.Reflection
 Imports System.Windows.Forms
 
 ''' <summary>
-''' Drives the modal dialogs that a job opens: when a form of type T shows, the action answers it.
+''' Drives the modal dialogs that a job opens: when a form of type T shows, the action answers it;
+''' disposing the timer returned stops the watch.
 ''' </summary>
 Public Module Modal
 
-    Public Sub WhenShown(Of T As Form)(ByVal answer As Action(Of T))
+    Public Function WhenShown(Of T As Form)(ByVal answer As Action(Of T)) As Timer
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    Dim shown As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible AndAlso f.Modal)
@@ -16,7 +17,8 @@ Public Module Modal
                                    answer(shown)
                                End Sub
         timer.Start()
-    End Sub
+        Return timer
+    End Function
 
     ''' <summary>
     ''' Raises a control's event as the user would, through its protected On... method.

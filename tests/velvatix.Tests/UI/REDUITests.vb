@@ -72,23 +72,51 @@ Public Class REDUITests
     End Sub
 
     <Fact>
-    Public Sub ALabelDoubleClickedIsTranslatedForAUserAllowedTo()
-        Assert.True(LoginAs("VELVATIX", SuperUserPassword))
+    Public Sub F1OnAControlOtherThanATextBoxAsksForHelpOnIt()
+        Assert.True(LoginAs("USR", "velvatix"))
+        Dim host As New RecordingHost
         Using window As New Form, screen As New REDUI
+            screen.WireUpTo(host)
             window.Controls.Add(screen)
             window.Show()
-            Dim label As KryptonLabel = screen.WP.Controls.OfType(Of KryptonLabel).Single(Function(l) l.Name = "InvPrefixLabel")
-            WhenShown(Of PS.TranslationDialog)(Sub(d)
-                                                   Assert.Equal(label.Text, d.OrgTextBox.Text)
-                                                   d.EnglishTextBox.Text = "Invoice prefix"
-                                                   d.DialogResult = DialogResult.OK
-                                               End Sub)
-            Raise(label, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0))
-            Assert.Equal("Invoice prefix", label.Text)
-            Assert.Equal("Invoice prefix", Helper.SatResourceProxy.UserVocabulary("UIPart.InvPrefix"))
-            Helper.SatResourceProxy.UserVocabulary.Remove("UIPart.InvPrefix")
+            Raise(screen.InvSerialKryptonTextBox, "OnKeyDown", New KeyEventArgs(Keys.F1))
+            Assert.Empty(host.Commands)
+            screen.ShowEventsKryptonCheckBox.Select()
+            Raise(screen.ShowEventsKryptonCheckBox, "OnKeyDown", New KeyEventArgs(Keys.F1))
+            Raise(screen.ShowEventsKryptonCheckBox, "OnKeyDown", New KeyEventArgs(Keys.F1 Or Keys.Control))
+            Assert.Equal({"Help", "HelpWriter"}, host.Commands)
+            Assert.All(host.Args, Sub(a) Assert.Equal("UIPart.ShowEventsKryptonCheckBox", a.ID))
         End Using
         velvatix.UsrMan.velvatixPrincipal.Logout()
+    End Sub
+
+    <Theory>
+    <InlineData("VELVATIX", SuperUserPassword, True)>
+    <InlineData("USR", "velvatix", False)>
+    Public Sub ALabelDoubleClickedIsTranslatedOnlyForAUserAllowedTo(ByVal user As String, ByVal password As String, ByVal allowed As Boolean)
+        Assert.True(LoginAs(user, password))
+        Dim shown As String = Nothing
+        Try
+            Using window As New Form, screen As New REDUI
+                window.Controls.Add(screen)
+                window.Show()
+                Dim label As KryptonLabel = screen.WP.Controls.OfType(Of KryptonLabel).Single(Function(l) l.Name = "InvPrefixLabel")
+                Dim caption As String = label.Text
+                Using WhenShown(Of PS.TranslationDialog)(Sub(d)
+                                                             shown = d.OrgTextBox.Text
+                                                             d.EnglishTextBox.Text = "Invoice prefix"
+                                                             d.DialogResult = DialogResult.OK
+                                                         End Sub)
+                    Raise(label, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0))
+                End Using
+                Assert.Equal(If(allowed, caption, Nothing), shown)
+                Assert.Equal(If(allowed, "Invoice prefix", caption), label.Text)
+                Assert.Equal(allowed, Helper.SatResourceProxy.UserVocabulary.ContainsKey("UIPart.InvPrefix"))
+            End Using
+        Finally
+            Helper.SatResourceProxy.UserVocabulary.Remove("UIPart.InvPrefix")
+            velvatix.UsrMan.velvatixPrincipal.Logout()
+        End Try
     End Sub
 
     <Fact>

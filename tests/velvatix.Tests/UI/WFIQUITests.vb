@@ -208,13 +208,19 @@ Public Class WFIQUITests
     <Fact>
     Public Sub GridProxyChangesAGridsSettingsThroughThePropertiesDialog()
         Dim grid As New GridEX With {.RootTable = New GridEXTable}
+        Dim proxy As New GridProxy(grid)
+        Dim edited As Object = Nothing, header As String = Nothing
         WhenShown(Of PropertiesDialog)(Sub(d)
-                                           Dim settings = System.ComponentModel.TypeDescriptor.GetProperties(d.PropertyGrid1.SelectedObject)
-                                           settings("AlternatingColors").SetValue(d.PropertyGrid1.SelectedObject, True)
-                                           settings("HeadersLine").SetValue(d.PropertyGrid1.SelectedObject, 5)
+                                           edited = d.PropertyGrid1.SelectedObject
+                                           header = d.Text
+                                           Dim settings = System.ComponentModel.TypeDescriptor.GetProperties(edited)
+                                           settings("AlternatingColors").SetValue(edited, True)
+                                           settings("HeadersLine").SetValue(edited, 5)
                                            d.Close()
                                        End Sub)
-        PropertiesDialog.ShowPropertiesOf(New GridProxy(grid))
+        PropertiesDialog.ShowPropertiesOf(CObj(proxy))
+        Assert.Same(proxy, edited)
+        Assert.Equal("Properties", header)
         Assert.True(grid.AlternatingColors)
         Assert.Equal(3, grid.RootTable.HeaderLines)
     End Sub

@@ -44,7 +44,8 @@ Public Class OpenLdapLoginTests
         Assert.Contains("Invalid Credentials", wrong.Message)
         Assert.Throws(Of SecurityException)(Function() Login("lda3", "secret3", path))
         Assert.ThrowsAny(Of Exception)(Function() Login("lda1", "wrong", path))
-        Dim stopped As Exception = Assert.ThrowsAny(Of Exception)(Function() Login("lda1", "secret1", path))
+        ' The counter refuses the fourth attempt before it connects: there is nothing to wait for.
+        Dim stopped As Exception = Assert.Throws(Of Exception)(Function() velvatixPrincipal.LoginOpenLDAP("cn=lda1," & OpenLdapServer.People, "secret1", path))
         Assert.Contains("3 times", stopped.Message)
         Assert.Equal(String.Empty, velvatixContext.CurrentUserCode)
         velvatixPrincipal.Logout()

@@ -55,7 +55,7 @@ Public Class LoginTests
         velvatixPrincipal.Logout()
         Assert.True(velvatixPrincipal.LoginByEmplCode("E-100", "pw"))
         Assert.Equal("LE1", velvatixContext.CurrentUserCode)
-        Assert.ThrowsAny(Of Exception)(Function() velvatixPrincipal.LoginByEmplCode("E-999", "pw"))
+        Assert.Throws(Of Security.SecurityException)(Function() velvatixPrincipal.LoginByEmplCode("E-999", "pw"))
         velvatixPrincipal.Logout()
     End Sub
 

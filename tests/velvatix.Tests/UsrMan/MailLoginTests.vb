@@ -28,7 +28,7 @@ Public Class MailLoginTests
 
     <Fact>
     Public Sub AGoogleAccountWithAWrongPasswordOrUnmappedIsRefused()
-        Assert.ThrowsAny(Of Exception)(Function() velvatixPrincipal.LoginGoogleAccount("gm1@gmail.example", "wrong"))
+        Assert.Throws(Of Exception)(Function() velvatixPrincipal.LoginGoogleAccount("gm1@gmail.example", "wrong"))
         Assert.Throws(Of SecurityException)(Function() velvatixPrincipal.LoginGoogleAccount("gm9@gmail.example", "gmsecret"))
         Assert.Equal(String.Empty, velvatixContext.CurrentUserCode)
     End Sub
@@ -50,7 +50,7 @@ Public Class MailLoginTests
 
     <Fact>
     Public Sub AMailAccountWithAWrongPasswordOrUnmappedIsRefused()
-        Assert.ThrowsAny(Of Exception)(Function() velvatixPrincipal.LoginMailAccount("ml1@mail.example", "wrong", "127.0.0.1", _server.Port.ToString, False, "notice@mail.example"))
+        Assert.Throws(Of Exception)(Function() velvatixPrincipal.LoginMailAccount("ml1@mail.example", "wrong", "127.0.0.1", _server.Port.ToString, False, "notice@mail.example"))
         Assert.Throws(Of SecurityException)(Function() velvatixPrincipal.LoginMailAccount("ml9@mail.example", "mlsecret", "127.0.0.1", _server.Port.ToString, False, "notice@mail.example"))
         Assert.Equal(String.Empty, velvatixContext.CurrentUserCode)
     End Sub

@@ -10,12 +10,8 @@ Public Class OPDictionaryTests
     End Function
 
     <Fact>
-    Public Sub ACommandHasItsOwnPosition()
+    Public Sub ACommandHasItsOwnPositionCopyIsCheckedAsCreateAndNavigationAsThePart()
         Assert.Equal(PosOf("velvatix.UsrMan.OD.Delete"), OPDictionary.Position("VELVATIX.USRMAN.OD.DELETE"))
-    End Sub
-
-    <Fact>
-    Public Sub CopyIsCheckedAsCreateAndNavigationAsThePart()
         Assert.Equal(PosOf("velvatix.UsrMan.OD.Create"), OPDictionary.Position("VELVATIX.USRMAN.OD.COPY"))
         Assert.Equal(PosOf("velvatix.UsrMan.OD"), OPDictionary.Position("VELVATIX.USRMAN.OD.Next"))
         Assert.Equal(PosOf("velvatix.UsrMan.OD"), OPDictionary.Position("VELVATIX.USRMAN.OD."))

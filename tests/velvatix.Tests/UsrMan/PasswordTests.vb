@@ -18,15 +18,18 @@ Public Class PasswordTests
     <Fact>
     Public Sub ThePolicyIsSavedAndReadBackAndChecksAPassword()
         SetPolicy("6", True, False)
-        PasswordRules.InvalidateCache()
-        Assert.True(PasswordRules.Exists)
-        Assert.Equal("6", PasswordRules.GetPasswordRules.MinimumPasswordLength)
-        Dim warning As String = String.Empty
-        Assert.False(PasswordRules.IsPasswordObeyedRules(" abc ", warning))
-        Assert.Contains("minimum length", warning)
-        Assert.Contains("number", warning)
-        Assert.True(PasswordRules.IsPasswordObeyedRules("abcdef1", warning))
-        SetPolicy("", False, False)
+        Try
+            PasswordRules.InvalidateCache()
+            Assert.True(PasswordRules.Exists)
+            Assert.Equal("6", PasswordRules.GetPasswordRules.MinimumPasswordLength)
+            Dim warning As String = String.Empty
+            Assert.False(PasswordRules.IsPasswordObeyedRules(" abc ", warning))
+            Assert.Contains("minimum length", warning)
+            Assert.Contains("number", warning)
+            Assert.True(PasswordRules.IsPasswordObeyedRules("abcdef1", warning))
+        Finally
+            SetPolicy("", False, False)
+        End Try
     End Sub
 
     <Fact>
@@ -38,14 +41,17 @@ Public Class PasswordTests
         user.Password = "first1"
         user.Save()
         SetPolicy("", False, True)
-        Assert.True(LoginAs("PW1", "first1"))
-        Assert.ThrowsAny(Of System.Security.SecurityException)(Sub() OD.ApplyNewPassword("wrong", "second2"))
-        OD.ApplyNewPassword("first1", "second2")
-        Assert.ThrowsAny(Of System.Security.SecurityException)(Sub() OD.ApplyNewPassword("second2", "second2"))
-        Assert.True(LoginAs("PW1", "second2"))
-        Assert.False(LoginAs("PW1", "first1"))
-        SetPolicy("", False, False)
-        velvatixPrincipal.Logout()
+        Try
+            Assert.True(LoginAs("PW1", "first1"))
+            Assert.ThrowsAny(Of System.Security.SecurityException)(Sub() OD.ApplyNewPassword("wrong", "second2"))
+            OD.ApplyNewPassword("first1", "second2")
+            Assert.ThrowsAny(Of System.Security.SecurityException)(Sub() OD.ApplyNewPassword("second2", "second2"))
+            Assert.True(LoginAs("PW1", "second2"))
+            Assert.False(LoginAs("PW1", "first1"))
+        Finally
+            SetPolicy("", False, False)
+            velvatixPrincipal.Logout()
+        End Try
     End Sub
 
     <Fact>
