@@ -83,18 +83,14 @@ namespace SqlServerStandIn
                             io.WriteMessage(4, o.Finish(true));
                             continue;
                         }
-                        if (type == 0x06) { o.Done(TdsOut.DONE, TdsOut.ATTN, 0, 0); io.WriteMessage(4, o.Finish(false)); continue; }
                         bool batch = type != 0x03;
                         lock (Engine.Gate)
                         {
                             try
                             {
-                                if (engine == null) throw new SqlError(18456, "Login failed: no LOGIN7 was sent.");
                                 var r = new TdsIn(msg);
                                 if (type == 0x01) { r.SkipHeaders(); engine.Batch(r.Chars((msg.Length - r.P) / 2), null, o, false); }
                                 else if (type == 0x03) Rpc(engine, r, o);
-                                else if (type == 0x0E) Transaction(engine, r, o);
-                                else o.Done(TdsOut.DONE, 0, 0, 0);
                             }
                             catch (Exception ex)
                             {
@@ -114,23 +110,6 @@ namespace SqlServerStandIn
             finally { if (engine != null) lock (Engine.Gate) engine.Close(); }
         }
 
-        static long tranIds;
-
-        /// <summary>Transaction manager request: begin (5), commit (7) or rollback (8) of a local
-        /// transaction, done as a SQLite transaction on this connection.</summary>
-        static void Transaction(Engine engine, TdsIn r, TdsOut o)
-        {
-            r.SkipHeaders();
-            int kind = r.U16();
-            if (kind == 5) { engine.Batch("BEGIN TRANSACTION", null, new TdsOut(), false); o.EnvTran(8, engine.TranId = Interlocked.Increment(ref tranIds)); }
-            else if (kind == 7 || kind == 8)
-            {
-                engine.Batch(kind == 7 ? "COMMIT" : "ROLLBACK", null, new TdsOut(), false);
-                o.EnvTran((byte)(kind == 7 ? 9 : 10), engine.TranId);
-            }
-            o.Done(TdsOut.DONE, 0, 0, 0);
-        }
-
         /// <summary>PRELOGIN answer: version, encryption not supported, no instance, no MARS.</summary>
         static byte[] Prelogin()
         {
@@ -147,36 +126,28 @@ namespace SqlServerStandIn
             return ms.ToArray();
         }
 
-        /// <summary>RPC: sp_executesql (by name or ProcID 10) or a stored procedure by name, with
-        /// named parameters. Several RPCs may come in one request.</summary>
+        /// <summary>RPC: sp_executesql (ProcID 10, its @stmt first by position) or a stored
+        /// procedure by name, with named parameters.</summary>
         static void Rpc(Engine engine, TdsIn r, TdsOut o)
         {
             r.SkipHeaders();
+            int nameLen = r.U16();
+            string name = nameLen == 0xFFFF ? (r.U16() == 10 ? "sp_executesql" : "?") : r.Chars(nameLen);
+            r.U16(); // option flags
+            var named = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase); var pos = new List<object>();
             while (r.More)
             {
-                int nameLen = r.U16();
-                string name = nameLen == 0xFFFF ? (r.U16() == 10 ? "sp_executesql" : "?") : r.Chars(nameLen);
-                r.U16(); // option flags
-                var named = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase); var pos = new List<object>();
-                while (r.More && r.Peek() != 0x80 && r.Peek() != 0xFF)
-                {
-                    string pn = r.Chars(r.U8()); byte status = r.U8(); object v = r.Value();
-                    if ((status & 2) != 0) continue; // "use the default"
-                    if (pn.Length > 0) named[pn] = v; else pos.Add(v);
-                }
-                if (r.More) r.U8();
-                string bare = name.ToLowerInvariant().Replace("[", "").Replace("]", "");
-                if (bare == "sp_executesql" || bare == "sys.sp_executesql")
-                {
-                    // @stmt and @params come first, by position or by name
-                    object stmt = pos.Count > 0 ? pos[0] : named.ContainsKey("@stmt") ? named["@stmt"] : "";
-                    named.Remove("@stmt"); named.Remove("@params");
-                    engine.Batch(stmt as string ?? "", named, o, true);
-                    o.ReturnStatus(0);
-                    o.Done(TdsOut.DONEPROC, 0, 0, 0);
-                }
-                else engine.CallProc(name, named, pos, o);
+                string pn = r.Chars(r.U8()); byte status = r.U8(); object v = r.Value();
+                if ((status & 2) != 0) continue; // "use the default"
+                if (pn.Length > 0) named[pn] = v; else pos.Add(v);
             }
+            if (name == "sp_executesql")
+            {
+                engine.Batch((string)pos[0], named, o, true); // pos[1] is @params
+                o.ReturnStatus(0);
+                o.Done(TdsOut.DONEPROC, 0, 0, 0);
+            }
+            else engine.CallProc(name, named, o);
         }
     }
 }
