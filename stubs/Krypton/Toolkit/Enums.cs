@@ -1,6 +1,8 @@
 // Stand-in for the Krypton Toolkit, written for this project from its callers: the enumerations.
-// Only the members that the project's designers and code name are here (plus a few that the
-// stand-in uses itself); their order and values are this stand-in's own.
+// Only the values that the project's designers and code name are here, plus the few the stand-in
+// uses itself (the default button glyph and label style, the palette's header and link styles,
+// all border sides); their order and values are this stand-in's own. A property held only starts
+// at the first value of its enumeration.
 using System;
 
 namespace ComponentFactory.Krypton.Toolkit
@@ -8,42 +10,25 @@ namespace ComponentFactory.Krypton.Toolkit
     /// <summary>Which palette a control draws with. The stand-in has one palette, so the value is only held.</summary>
     public enum PaletteMode
     {
-        Global,
-        ProfessionalSystem,
         ProfessionalOffice2003,
-        Office2007Blue,
-        Office2007Silver,
-        Office2007Black,
-        Custom,
     }
 
     /// <summary>The background looks a palette knows.</summary>
     public enum PaletteBackStyle
     {
         ButtonStandalone,
-        ButtonCluster,
-        ControlClient,
-        ControlAlternate,
-        ControlRibbon,
         ControlRibbonTabContext,
         PanelClient,
         PanelAlternate,
         PanelLayoutPanelTransparent,
         HeaderPrimary,
         HeaderSecondary,
-        HeaderForm,
-        InputControlStandalone,
     }
 
-    /// <summary>The border looks a palette knows.</summary>
+    /// <summary>The border looks a palette knows; held only.</summary>
     public enum PaletteBorderStyle
     {
-        ButtonStandalone,
-        ControlClient,
-        HeaderPrimary,
-        HeaderSecondary,
         HeaderForm,
-        InputControlStandalone,
     }
 
     /// <summary>The text looks a palette knows.</summary>
@@ -53,10 +38,8 @@ namespace ComponentFactory.Krypton.Toolkit
         ButtonList,
         ButtonMDICaption,
         LabelNormalControl,
-        LabelTitleControl,
         HeaderPrimary,
         HeaderSecondary,
-        InputControlStandalone,
     }
 
     /// <summary>The state a palette value is asked for.</summary>
@@ -64,56 +47,37 @@ namespace ComponentFactory.Krypton.Toolkit
     {
         Normal,
         Disabled,
-        Tracking,
-        Pressed,
-        CheckedNormal,
         LinkNotVisitedOverride,
-        LinkVisitedOverride,
-        FocusOverride,
     }
 
-    /// <summary>
-    /// How two colours fill an area. Solid uses the first colour; every other value, named or
-    /// not (one designer casts 12), fills a linear gradient from the first colour to the second.
-    /// </summary>
+    /// <summary>How two colours fill an area; held only (one designer casts 12): the stand-in fills with one colour.</summary>
     public enum PaletteColorStyle
     {
-        Inherit = -1,
-        Solid = 0,
-        Linear = 1,
-        HalfCut = 2,
-        EarlyOneNote = 3,
-        RadialPath = 4,
+        HalfCut,
+        EarlyOneNote,
+        RadialPath,
     }
 
     /// <summary>What a gradient is aligned to; held only.</summary>
     public enum PaletteRectangleAlign
     {
-        Inherit,
-        Local,
         Control,
-        Form,
     }
 
     /// <summary>Which sides of a border are drawn.</summary>
     [Flags]
     public enum PaletteDrawBorders
     {
-        None = 0,
         Top = 1,
         Bottom = 2,
         Left = 4,
         Right = 8,
-        TopBottom = Top | Bottom,
-        LeftRight = Left | Right,
         All = Top | Bottom | Left | Right,
     }
 
-    /// <summary>Which end of a header a button spec sits at; Inherit is the far (right) end.</summary>
+    /// <summary>Which end of a header a button spec sits at; held only: the stand-in puts every spec at the far (right) end.</summary>
     public enum PaletteRelativeEdgeAlign
     {
-        Inherit,
-        Near,
         Far,
     }
 
@@ -127,21 +91,12 @@ namespace ComponentFactory.Krypton.Toolkit
         Previous,
         ArrowLeft,
         ArrowRight,
-        ArrowUp,
-        ArrowDown,
-        FormClose,
         FormMin,
-        FormMax,
     }
 
     /// <summary>The look of a button; held only.</summary>
     public enum PaletteButtonStyle
     {
-        Inherit,
-        Standalone,
-        Alternate,
-        LowProfile,
-        ButtonSpec,
         Cluster,
     }
 
@@ -149,21 +104,13 @@ namespace ComponentFactory.Krypton.Toolkit
     public enum LabelStyle
     {
         NormalControl,
-        BoldControl,
-        ItalicControl,
         TitleControl,
-        NormalPanel,
         BoldPanel,
-        ItalicPanel,
-        TitlePanel,
     }
 
-    /// <summary>Which side of its owner a bar or header lies on.</summary>
+    /// <summary>Which side of its owner a bar lies on; held only.</summary>
     public enum VisualOrientation
     {
-        Top,
         Bottom,
-        Left,
-        Right,
     }
 }

@@ -2,10 +2,7 @@
 // values property bags, the global palette, and the drawing helpers the controls share.
 using System;
 using System.Collections.Generic;
-using System.ComponentModel;
 using System.Drawing;
-using System.Drawing.Drawing2D;
-using System.Drawing.Imaging;
 using System.Windows.Forms;
 
 namespace ComponentFactory.Krypton.Toolkit
@@ -13,10 +10,9 @@ namespace ComponentFactory.Krypton.Toolkit
     #region Property bags
 
     /// <summary>
-    /// Base of every bag: holds what is set on it and tells its owning control, which applies
-    /// the values where WinForms has the same thing.
+    /// Base of the bags whose values a control applies: holds what is set on it and tells its
+    /// owning control, which applies the values where WinForms has the same thing.
     /// </summary>
-    [TypeConverter(typeof(ExpandableObjectConverter))]
     public abstract class PaletteStorage
     {
         internal Action Owner;
@@ -29,181 +25,111 @@ namespace ComponentFactory.Krypton.Toolkit
             field = value;
             Owner?.Invoke();
         }
-
-        public override string ToString() => string.Empty;
     }
 
-    /// <summary>A background: one or two colours and how they blend.</summary>
-    public class PaletteBack : PaletteStorage
+    /// <summary>A background's gradient settings; held only: the stand-in fills with one colour.</summary>
+    public class PaletteBack
     {
-        private Color _color1 = Color.Empty, _color2 = Color.Empty;
-        private PaletteColorStyle _colorStyle = PaletteColorStyle.Inherit;
-        private PaletteRectangleAlign _colorAlign = PaletteRectangleAlign.Inherit;
-        private float _colorAngle = -1f;
-
-        public PaletteBack(Action owner) : base(owner) { }
-
-        public Color Color1 { get => _color1; set => Set(ref _color1, value); }
-        public Color Color2 { get => _color2; set => Set(ref _color2, value); }
-        public PaletteColorStyle ColorStyle { get => _colorStyle; set => Set(ref _colorStyle, value); }
-        public PaletteRectangleAlign ColorAlign { get => _colorAlign; set => Set(ref _colorAlign, value); }
-        public float ColorAngle { get => _colorAngle; set => Set(ref _colorAngle, value); }
-
-        internal bool IsSet => !_color1.IsEmpty;
+        public Color Color2 { get; set; }
+        public PaletteColorStyle ColorStyle { get; set; }
+        public PaletteRectangleAlign ColorAlign { get; set; }
+        public float ColorAngle { get; set; }
     }
 
-    /// <summary>The look that a KryptonBorderEdge draws.</summary>
-    public class PaletteBorderEdgeRedirect : PaletteBack
+    /// <summary>A border: colour, which sides, rounding and width.</summary>
+    public class PaletteBorder : PaletteStorage
     {
-        public PaletteBorderEdgeRedirect(Action owner) : base(owner) { }
-    }
-
-    /// <summary>A border: colours, which sides, rounding and width.</summary>
-    public class PaletteBorder : PaletteBack
-    {
+        private Color _color1 = Color.Empty;
         private PaletteDrawBorders _drawBorders = PaletteDrawBorders.All;
-        private int _rounding = -1, _width = -1;
+        private int _width = -1;
 
         public PaletteBorder(Action owner) : base(owner) { }
 
+        public Color Color1 { get => _color1; set => Set(ref _color1, value); }
         public PaletteDrawBorders DrawBorders { get => _drawBorders; set => Set(ref _drawBorders, value); }
         /// <summary>Held only: the stand-in draws square corners.</summary>
-        public int Rounding { get => _rounding; set => Set(ref _rounding, value); }
+        public int Rounding { get; set; }
         /// <summary>Border width in pixels; -1 means 1.</summary>
         public int Width { get => _width; set => Set(ref _width, value); }
 
         internal int Thickness => _width < 0 ? 1 : _width;
     }
 
-    /// <summary>The font and colour of one kind of text.</summary>
-    public class PaletteContentText : PaletteStorage
-    {
-        private Font _font;
-        private Color _color1 = Color.Empty;
-
-        public PaletteContentText(Action owner) : base(owner) { }
-
-        public Font Font { get => _font; set => Set(ref _font, value); }
-        public Color Color1 { get => _color1; set => Set(ref _color1, value); }
-    }
-
-    /// <summary>The text of a control: its own font and colour, or those of its short and long texts.</summary>
+    /// <summary>The font of a control's text.</summary>
     public class PaletteContent : PaletteStorage
     {
         private Font _font;
-        private Color _color1 = Color.Empty;
 
-        public PaletteContent(Action owner) : base(owner)
-        {
-            ShortText = new PaletteContentText(owner);
-            LongText = new PaletteContentText(owner);
-        }
+        public PaletteContent(Action owner) : base(owner) { }
 
         public Font Font { get => _font; set => Set(ref _font, value); }
-        public Color Color1 { get => _color1; set => Set(ref _color1, value); }
-        public PaletteContentText ShortText { get; }
-        public PaletteContentText LongText { get; }
-
-        internal Font EffectiveFont => _font ?? ShortText.Font;
-        internal Color EffectiveColor => _color1.IsEmpty ? ShortText.Color1 : _color1;
     }
 
-    /// <summary>Background, border and text of a control in one state.</summary>
-    public class PaletteTriple : PaletteStorage
+    /// <summary>Border and text of a KryptonTextBox, common to its states or while it is active.</summary>
+    public class PaletteTriple
     {
-        public PaletteTriple(Action owner) : base(owner)
+        public PaletteTriple(Action owner)
         {
-            Back = new PaletteBack(owner);
             Border = new PaletteBorder(owner);
             Content = new PaletteContent(owner);
         }
 
-        public PaletteBack Back { get; }
         public PaletteBorder Border { get; }
         public PaletteContent Content { get; }
     }
 
-    /// <summary>The look of a KryptonTextBox in one state (StateActive, StateNormal, StateDisabled).</summary>
-    public class PaletteInputControlTripleStates : PaletteTriple
+    /// <summary>The look of the primary header of a KryptonHeaderGroup.</summary>
+    public class PaletteHeaderPaddingRedirect
     {
-        public PaletteInputControlTripleStates(Action owner) : base(owner) { }
-    }
+        public PaletteHeaderPaddingRedirect(Action owner) { Border = new PaletteBorder(owner); }
 
-    /// <summary>The look of a KryptonTextBox common to all its states.</summary>
-    public class PaletteInputControlTripleRedirect : PaletteInputControlTripleStates
-    {
-        public PaletteInputControlTripleRedirect(Action owner) : base(owner) { }
-    }
-
-    /// <summary>The look of one header of a KryptonHeaderGroup.</summary>
-    public class PaletteHeaderPaddingRedirect : PaletteTriple
-    {
-        public PaletteHeaderPaddingRedirect(Action owner) : base(owner) { }
-    }
-
-    /// <summary>The look of a KryptonHeaderGroup: its frame and its two headers.</summary>
-    public class PaletteHeaderGroupRedirect : PaletteStorage
-    {
-        public PaletteHeaderGroupRedirect(Action owner) : base(owner)
-        {
-            Back = new PaletteBack(owner);
-            Border = new PaletteBorder(owner);
-            HeaderPrimary = new PaletteHeaderPaddingRedirect(owner);
-            HeaderSecondary = new PaletteHeaderPaddingRedirect(owner);
-        }
-
-        public PaletteBack Back { get; }
         public PaletteBorder Border { get; }
+    }
+
+    /// <summary>The look of a KryptonHeaderGroup: its primary header.</summary>
+    public class PaletteHeaderGroupRedirect
+    {
+        public PaletteHeaderGroupRedirect(Action owner) { HeaderPrimary = new PaletteHeaderPaddingRedirect(owner); }
+
         public PaletteHeaderPaddingRedirect HeaderPrimary { get; }
-        public PaletteHeaderPaddingRedirect HeaderSecondary { get; }
     }
 
     #endregion
 
     #region Values
 
-    /// <summary>Text, extra text and image shown by a control.</summary>
+    /// <summary>Text, extra text and image shown by a KryptonLabel, KryptonLinkLabel, KryptonButton or KryptonCheckBox.</summary>
     public class ContentValues : PaletteStorage
     {
         private string _text = string.Empty, _extraText = string.Empty;
         private Image _image;
-        private Color _imageTransparentColor = Color.Empty;
 
         public ContentValues(Action owner) : base(owner) { }
 
         public string Text { get => _text; set => Set(ref _text, value ?? string.Empty); }
         public string ExtraText { get => _extraText; set => Set(ref _extraText, value ?? string.Empty); }
         public Image Image { get => _image; set => Set(ref _image, value); }
-        public Color ImageTransparentColor { get => _imageTransparentColor; set => Set(ref _imageTransparentColor, value); }
+        /// <summary>Held only: the image is drawn as it is.</summary>
+        public Color ImageTransparentColor { get; set; }
 
         /// <summary>Takes the owner's Text without telling the owner back.</summary>
         internal void SyncText(string text) => _text = text ?? string.Empty;
     }
 
-    /// <summary>The values of a KryptonLabel, KryptonLinkLabel, KryptonCheckBox or KryptonRadioButton.</summary>
-    public class LabelValues : ContentValues
-    {
-        public LabelValues(Action owner) : base(owner) { }
-    }
-
     /// <summary>The images a KryptonButton shows in its checked states; held only.</summary>
-    public class ButtonImageStates : PaletteStorage
+    public class ButtonImageStates
     {
-        private Image _checkedNormal, _checkedPressed, _checkedTracking;
-
-        public ButtonImageStates(Action owner) : base(owner) { }
-
-        public Image ImageCheckedNormal { get => _checkedNormal; set => Set(ref _checkedNormal, value); }
-        public Image ImageCheckedPressed { get => _checkedPressed; set => Set(ref _checkedPressed, value); }
-        public Image ImageCheckedTracking { get => _checkedTracking; set => Set(ref _checkedTracking, value); }
+        public Image ImageCheckedNormal { get; set; }
+        public Image ImageCheckedPressed { get; set; }
+        public Image ImageCheckedTracking { get; set; }
     }
 
     /// <summary>The values of a KryptonButton.</summary>
     public class ButtonValues : ContentValues
     {
-        public ButtonValues(Action owner) : base(owner) { ImageStates = new ButtonImageStates(owner); }
+        public ButtonValues(Action owner) : base(owner) { }
 
-        public ButtonImageStates ImageStates { get; }
+        public ButtonImageStates ImageStates { get; } = new ButtonImageStates();
     }
 
     /// <summary>The heading, description and image of a header.</summary>
@@ -211,26 +137,14 @@ namespace ComponentFactory.Krypton.Toolkit
     {
         private string _heading = string.Empty, _description = string.Empty;
         private Image _image;
-        private Color _imageTransparentColor = Color.Empty;
 
         public HeaderValues(Action owner) : base(owner) { }
 
         public string Heading { get => _heading; set => Set(ref _heading, value ?? string.Empty); }
         public string Description { get => _description; set => Set(ref _description, value ?? string.Empty); }
         public Image Image { get => _image; set => Set(ref _image, value); }
-        public Color ImageTransparentColor { get => _imageTransparentColor; set => Set(ref _imageTransparentColor, value); }
-    }
-
-    /// <summary>The values of the primary (top) header of a KryptonHeaderGroup.</summary>
-    public class HeaderGroupValuesPrimary : HeaderValues
-    {
-        public HeaderGroupValuesPrimary(Action owner) : base(owner) { }
-    }
-
-    /// <summary>The values of the secondary (bottom) header of a KryptonHeaderGroup.</summary>
-    public class HeaderGroupValuesSecondary : HeaderValues
-    {
-        public HeaderGroupValuesSecondary(Action owner) : base(owner) { }
+        /// <summary>Held only: the image is drawn as it is.</summary>
+        public Color ImageTransparentColor { get; set; }
     }
 
     #endregion
@@ -246,7 +160,7 @@ namespace ComponentFactory.Krypton.Toolkit
     }
 
     /// <summary>Gives access to the palette that every control draws with.</summary>
-    public class KryptonManager : Component
+    public static class KryptonManager
     {
         private static readonly IPalette _palette = new SystemPalette();
 
@@ -263,12 +177,9 @@ namespace ComponentFactory.Krypton.Toolkit
             switch (style)
             {
                 case PaletteBackStyle.PanelLayoutPanelTransparent: return Color.Transparent;
-                case PaletteBackStyle.InputControlStandalone: return SystemColors.Window;
                 case PaletteBackStyle.PanelAlternate:
-                case PaletteBackStyle.ControlAlternate:
                 case PaletteBackStyle.ControlRibbonTabContext: return SystemColors.ControlLight;
-                case PaletteBackStyle.HeaderPrimary:
-                case PaletteBackStyle.HeaderForm: return SystemColors.ActiveCaption;
+                case PaletteBackStyle.HeaderPrimary: return SystemColors.ActiveCaption;
                 case PaletteBackStyle.HeaderSecondary: return SystemColors.InactiveCaption;
                 default: return SystemColors.Control;
             }
@@ -280,7 +191,6 @@ namespace ComponentFactory.Krypton.Toolkit
             {
                 case PaletteState.Disabled: return SystemColors.GrayText;
                 case PaletteState.LinkNotVisitedOverride: return Color.Blue;
-                case PaletteState.LinkVisitedOverride: return Color.Purple;
             }
             switch (style)
             {
@@ -324,13 +234,15 @@ namespace ComponentFactory.Krypton.Toolkit
         }
 
         /// <summary>Draws an image followed by a text and an extra text, left aligned and vertically centred.</summary>
-        internal static void Content(Graphics g, Rectangle r, Image image, Color transparent, string text, Font font,
+        internal static void Content(Graphics g, Rectangle r, Image image, string text, Font font,
             string extra, Font extraFont, Color fore, bool mnemonic, bool enabled)
         {
             int x = r.X;
             if (image != null)
             {
-                Image(g, image, new Rectangle(x, r.Y + (r.Height - image.Height) / 2, image.Width, image.Height), transparent, enabled);
+                int y = r.Y + (r.Height - image.Height) / 2;
+                if (enabled) g.DrawImage(image, new Rectangle(x, y, image.Width, image.Height));
+                else ControlPaint.DrawImageDisabled(g, image, x, y, Color.Empty);
                 x += image.Width + Gap;
             }
             Color color = enabled ? fore : SystemColors.GrayText;
@@ -343,37 +255,11 @@ namespace ComponentFactory.Krypton.Toolkit
             }
         }
 
-        internal static void Image(Graphics g, Image image, Rectangle r, Color transparent, bool enabled)
+        /// <summary>Fills an area with one colour.</summary>
+        internal static void Back(Graphics g, Rectangle r, Color color)
         {
-            if (!enabled)
-            {
-                ControlPaint.DrawImageDisabled(g, image, r.X, r.Y, Color.Empty);
-            }
-            else if (transparent.IsEmpty || transparent.A == 0)
-            {
-                g.DrawImage(image, r);
-            }
-            else
-            {
-                using (var attributes = new ImageAttributes())
-                {
-                    attributes.SetColorKey(transparent, transparent);
-                    g.DrawImage(image, r, 0, 0, image.Width, image.Height, GraphicsUnit.Pixel, attributes);
-                }
-            }
-        }
-
-        /// <summary>Fills an area with one colour, or with a gradient to the second colour.</summary>
-        internal static void Back(Graphics g, Rectangle r, Color c1, Color c2, PaletteColorStyle style, float angle)
-        {
-            if (r.Width <= 0 || r.Height <= 0 || c1.IsEmpty) return;
-            if (c2.IsEmpty || style == PaletteColorStyle.Solid || style == PaletteColorStyle.Inherit)
-            {
-                using (var brush = new SolidBrush(c1)) g.FillRectangle(brush, r);
-                return;
-            }
-            using (var brush = new LinearGradientBrush(r, c1, c2, angle < 0 ? 90f : angle))
-                g.FillRectangle(brush, r);
+            if (r.Width <= 0 || r.Height <= 0) return;
+            using (var brush = new SolidBrush(color)) g.FillRectangle(brush, r);
         }
 
         /// <summary>Draws the chosen sides of a border inside a rectangle.</summary>

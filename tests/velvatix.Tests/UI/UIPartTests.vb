@@ -26,7 +26,7 @@ Public Class UIPartTests
         Dim host As New RecordingHost
         Dim part As New UIPart
         part.WireUpTo(host)
-        part.Part.ButtonSpecs.Cast(Of ComponentFactory.Krypton.Toolkit.ButtonSpec).Single(Function(b) b.UniqueName = "btnChoosePart").PerformClick()
+        part.Part.ButtonSpecs.Single(Function(b) b.UniqueName = "btnChoosePart").PerformClick()
         Assert.True(part.Floating)
         part.Floating = True
         Assert.Equal("ChangePartHosting", host.Commands.Single)
