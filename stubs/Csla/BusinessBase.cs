@@ -3,7 +3,6 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Linq;
-using System.Runtime.Serialization;
 using Csla.Core;
 using Csla.Validation;
 
@@ -11,7 +10,7 @@ namespace Csla
 {
     [Serializable]
     public abstract class BusinessBase<T> : IEditableBusinessObject, IPortalTarget, IEditableObject,
-        INotifyPropertyChanged, IDataErrorInfo, ICloneable
+        INotifyPropertyChanged, IDataErrorInfo
         where T : BusinessBase<T>
     {
         private bool _isNew = true;
@@ -19,7 +18,7 @@ namespace Csla
         private bool _isDeleted;
         [NotUndoable] private bool _isChild;
         [NotUndoable] private bool _bindingEdit;
-        [NotUndoable] private Stack<UndoState> _undo = new Stack<UndoState>();
+        [NotUndoable] private Stack<byte[]> _undo = new Stack<byte[]>();
         [NotUndoable] private ValidationRules _validationRules;
 
         [field: NonSerialized]
@@ -33,48 +32,36 @@ namespace Csla
         public bool IsDeleted { get { return _isDeleted; } }
         public virtual bool IsDirty { get { return _isDirty; } }
         public virtual bool IsValid { get { return ValidationRules.IsValid; } }
-        public virtual bool IsSavable { get { return IsDirty && IsValid; } }
-        protected bool IsChild { get { return _isChild; } }
-        protected int EditLevel { get { return _undo.Count; } }
+        public bool IsSavable { get { return IsDirty && IsValid; } }
 
-        public virtual BrokenRulesCollection BrokenRulesCollection { get { return ValidationRules.GetBrokenRules(); } }
+        public BrokenRulesCollection BrokenRulesCollection { get { return ValidationRules.GetBrokenRules(); } }
 
         protected void MarkNew() { _isNew = true; _isDeleted = false; MarkDirty(); }
         protected void MarkOld() { _isNew = false; MarkClean(); }
         protected void MarkDirty() { MarkDirty(false); }
-        protected void MarkDirty(bool suppressEvent)
+        private void MarkDirty(bool suppressEvent)
         {
             _isDirty = true;
             if (!suppressEvent) OnPropertyChanged(string.Empty);
         }
         protected void MarkClean() { _isDirty = false; OnPropertyChanged(string.Empty); }
-        protected void MarkDeleted() { _isDeleted = true; MarkDirty(); }
         protected void MarkAsChild() { _isChild = true; }
-
-        /// <summary>Marks a root object for deletion; the next Save deletes it.</summary>
-        public virtual void Delete()
-        {
-            if (_isChild) throw new NotSupportedException("A child object is deleted by removing it from its parent collection.");
-            MarkDeleted();
-        }
 
         #endregion
 
         #region Properties, identity
 
-        public bool CanReadProperty(string propertyName) { return true; }
         public bool CanReadProperty(string propertyName, bool throwOnFalse) { return true; }
-        public bool CanWriteProperty(string propertyName) { return true; }
         public bool CanWriteProperty(string propertyName, bool throwOnFalse) { return true; }
 
         /// <summary>Marks the object dirty, re-checks the property's rules and raises PropertyChanged.</summary>
-        protected virtual void PropertyHasChanged(string propertyName)
+        protected void PropertyHasChanged(string propertyName)
         {
             MarkDirty(true);
             foreach (var name in ValidationRules.CheckProperty(propertyName)) OnPropertyChanged(name);
         }
 
-        protected virtual void OnPropertyChanged(string propertyName)
+        private void OnPropertyChanged(string propertyName)
         {
             PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(propertyName));
         }
@@ -124,14 +111,14 @@ namespace Csla
 
         string IDataErrorInfo.Error
         {
-            get { return IsValid ? string.Empty : string.Join(Environment.NewLine, BrokenRulesCollection.Where(r => r.Severity == RuleSeverity.Error).Select(r => r.Description)); }
+            get { return IsValid ? string.Empty : string.Join(Environment.NewLine, BrokenRulesCollection.Select(r => r.Description)); }
         }
 
         string IDataErrorInfo.this[string columnName]
         {
             get
             {
-                var rule = ValidationRules.GetBrokenRules().GetFirstBrokenRule(columnName);
+                var rule = ValidationRules.GetBrokenRules().FirstOrDefault(r => r.Property == columnName);
                 return rule == null ? string.Empty : rule.Description;
             }
         }
@@ -166,72 +153,45 @@ namespace Csla
         void IEditableObject.EndEdit() { if (_bindingEdit) ApplyEdit(); }
         void IEditableObject.CancelEdit() { if (_bindingEdit) CancelEdit(); }
 
-        int IEditableBusinessObject.EditLevel { get { return EditLevel; } }
-        void IEditableBusinessObject.CopyState() { BeginEdit(); }
-        void IEditableBusinessObject.UndoChanges() { CancelEdit(); }
-        void IEditableBusinessObject.AcceptChanges() { ApplyEdit(); }
         void IEditableBusinessObject.DeleteChild()
         {
             if (!_isChild) throw new NotSupportedException("Only a child object can be deleted through its collection.");
-            MarkDeleted();
+            _isDeleted = true;
+            MarkDirty();
         }
 
         #endregion
 
         #region Clone, save, data portal
 
-        public virtual T Clone() { return Utilities.DeepCopy((T)this); }
-        object ICloneable.Clone() { return Clone(); }
+        public T Clone() { return Utilities.DeepCopy((T)this); }
 
         public virtual T Save()
         {
             if (_isChild) throw new NotSupportedException("A child object can not be saved directly; save its parent.");
-            if (!_isDeleted && !IsValid)
+            if (!IsValid)
                 throw new ValidationException("Object is not valid and can not be saved: " + BrokenRulesCollection);
             if (!IsDirty) return (T)this;
             return DataPortal.Update((T)this);
-        }
-
-        /// <summary>With forceUpdate, a new object is saved as an update of an existing row.</summary>
-        public virtual T Save(bool forceUpdate)
-        {
-            if (forceUpdate && _isNew) _isNew = false;
-            return Save();
         }
 
         void IPortalTarget.MarkNewByPortal() { MarkNew(); }
         void IPortalTarget.MarkOldByPortal() { MarkOld(); }
         void IPortalTarget.UpdateByPortal()
         {
-            if (_isDeleted)
-            {
-                if (_isNew) return;
-                DataPortal_DeleteSelf();
-                MarkNew();
-            }
-            else if (_isNew) { DataPortal_Insert(); MarkOld(); }
-            else { DataPortal_Update(); MarkOld(); }
+            if (_isNew) DataPortal_Insert();
+            else DataPortal_Update();
+            MarkOld();
         }
 
-        protected virtual void DataPortal_Create() { ValidationRules.CheckRules(); }
-        protected virtual void DataPortal_Create(object criteria) { throw NotImplemented("DataPortal_Create"); }
-        protected virtual void DataPortal_Fetch(object criteria) { throw NotImplemented("DataPortal_Fetch"); }
         protected virtual void DataPortal_Insert() { throw NotImplemented("DataPortal_Insert"); }
         protected virtual void DataPortal_Update() { throw NotImplemented("DataPortal_Update"); }
         protected virtual void DataPortal_DeleteSelf() { throw NotImplemented("DataPortal_DeleteSelf"); }
-        protected virtual void DataPortal_Delete(object criteria) { throw NotImplemented("DataPortal_Delete"); }
-        protected virtual void DataPortal_OnDataPortalInvoke(DataPortalEventArgs e) { }
-        protected virtual void DataPortal_OnDataPortalInvokeComplete(DataPortalEventArgs e) { }
-        protected virtual void DataPortal_OnDataPortalException(DataPortalEventArgs e, Exception ex) { }
 
         private Exception NotImplemented(string method)
         {
             return new NotSupportedException(method + " is not implemented by " + GetType().FullName + ".");
         }
-
-        [OnDeserialized]
-        private void OnDeserializedHandler(StreamingContext context) { OnDeserialized(context); }
-        protected virtual void OnDeserialized(StreamingContext context) { }
 
         #endregion
     }

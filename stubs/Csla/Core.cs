@@ -5,7 +5,6 @@ using System.ComponentModel;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using System.Runtime.Serialization;
 using System.Runtime.Serialization.Formatters.Binary;
 
 namespace Csla
@@ -16,7 +15,7 @@ namespace Csla
 
     /// <summary>Keeps a field out of the n-level undo snapshot.</summary>
     [AttributeUsage(AttributeTargets.Field, AllowMultiple = false)]
-    public sealed class NotUndoableAttribute : Attribute { }
+    internal sealed class NotUndoableAttribute : Attribute { }
 }
 
 namespace Csla.Core
@@ -26,12 +25,6 @@ namespace Csla.Core
     {
         bool IsDirty { get; }
         bool IsValid { get; }
-        bool IsNew { get; }
-        bool IsDeleted { get; }
-        int EditLevel { get; }
-        void CopyState();
-        void UndoChanges();
-        void AcceptChanges();
         void DeleteChild();
     }
 
@@ -43,12 +36,7 @@ namespace Csla.Core
         void UpdateByPortal();
     }
 
-    [Serializable]
-    public class RemovingItemEventArgs : EventArgs
-    {
-        public RemovingItemEventArgs(object removingItem) { RemovingItem = removingItem; }
-        public object RemovingItem { get; }
-    }
+    public class RemovingItemEventArgs : EventArgs { }
 
     /// <summary>A BindingList that refuses changes while IsReadOnly is true.</summary>
     [Serializable]
@@ -61,10 +49,9 @@ namespace Csla.Core
             AllowNew = false; AllowEdit = false; AllowRemove = false;
         }
 
-        public bool IsReadOnly
+        protected bool IsReadOnly
         {
-            get { return _isReadOnly; }
-            protected set { _isReadOnly = value; AllowEdit = !value; AllowRemove = !value; }
+            set { _isReadOnly = value; AllowEdit = !value; AllowRemove = !value; }
         }
 
         private void CheckWritable()
@@ -102,16 +89,10 @@ namespace Csla.Core
         public static T DeepCopy<T>(T source)
         {
             if (source == null) return default(T);
-            var f = new BinaryFormatter();
-            using (var ms = new MemoryStream())
-            {
-                f.Serialize(ms, source);
-                ms.Position = 0;
-                return (T)f.Deserialize(ms);
-            }
+            return (T)Deserialize(Serialize(source));
         }
 
-        public static byte[] Serialize(object value)
+        private static byte[] Serialize(object value)
         {
             using (var ms = new MemoryStream())
             {
@@ -120,13 +101,13 @@ namespace Csla.Core
             }
         }
 
-        public static object Deserialize(byte[] data)
+        private static object Deserialize(byte[] data)
         {
             using (var ms = new MemoryStream(data)) return new BinaryFormatter().Deserialize(ms);
         }
 
         /// <summary>The fields n-level undo takes: whole hierarchy, not [NonSerialized], not [NotUndoable], no delegates.</summary>
-        public static List<FieldInfo> UndoableFields(Type type)
+        private static List<FieldInfo> UndoableFields(Type type)
         {
             var list = new List<FieldInfo>();
             for (Type t = type; t != null && t != typeof(object); t = t.BaseType)
@@ -137,45 +118,23 @@ namespace Csla.Core
             return list;
         }
 
-        /// <summary>Copies the undoable fields (plus one extra value) by serialization; values that will not
-        /// serialize are kept by reference instead.</summary>
-        public static UndoState TakeSnapshot(object target, object extra)
+        /// <summary>Copies the undoable fields (plus one extra value) by serialization.</summary>
+        public static byte[] TakeSnapshot(object target, object extra)
         {
             var fields = UndoableFields(target.GetType());
             var values = new object[fields.Count + 1];
             for (int i = 0; i < fields.Count; i++) values[i] = fields[i].GetValue(target);
             values[fields.Count] = extra;
-            var state = new UndoState();
-            try { state.Data = Serialize(values); }
-            catch (SerializationException)
-            {
-                state.Raw = new object[values.Length];
-                for (int i = 0; i < values.Length; i++)
-                {
-                    try { Serialize(values[i]); }
-                    catch (SerializationException) { state.Raw[i] = values[i]; values[i] = null; }
-                }
-                state.Data = Serialize(values);
-            }
-            return state;
+            return Serialize(values);
         }
 
         /// <summary>Puts the snapshot's field values back and returns its extra value.</summary>
-        public static object RestoreSnapshot(object target, UndoState state)
+        public static object RestoreSnapshot(object target, byte[] snapshot)
         {
             var fields = UndoableFields(target.GetType());
-            var values = (object[])Deserialize(state.Data);
-            for (int i = 0; i < values.Length; i++)
-                if (state.Raw != null && state.Raw[i] != null) values[i] = state.Raw[i];
+            var values = (object[])Deserialize(snapshot);
             for (int i = 0; i < fields.Count; i++) fields[i].SetValue(target, values[i]);
             return values[fields.Count];
         }
-    }
-
-    [Serializable]
-    internal sealed class UndoState
-    {
-        public byte[] Data;
-        [NonSerialized] public object[] Raw;
     }
 }

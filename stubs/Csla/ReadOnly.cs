@@ -6,7 +6,7 @@ using Csla.Core;
 namespace Csla
 {
     [Serializable]
-    public abstract class ReadOnlyBase<T> : ICloneable where T : ReadOnlyBase<T>
+    public abstract class ReadOnlyBase<T> where T : ReadOnlyBase<T>
     {
         protected ReadOnlyBase() { }
 
@@ -31,28 +31,13 @@ namespace Csla
             object id = GetIdValue();
             return id == null ? base.ToString() : id.ToString();
         }
-
-        public bool CanReadProperty(string propertyName) { return true; }
-        public bool CanReadProperty(string propertyName, bool throwOnFalse) { return true; }
-        protected virtual void AddAuthorizationRules() { }
-
-        public virtual T Clone() { return Utilities.DeepCopy((T)this); }
-        object ICloneable.Clone() { return Clone(); }
-
-        protected virtual void DataPortal_Fetch(object criteria)
-        {
-            throw new NotSupportedException("DataPortal_Fetch is not implemented by " + GetType().FullName + ".");
-        }
     }
 
     [Serializable]
-    public abstract class ReadOnlyListBase<T, C> : ReadOnlyBindingList<C>, ICloneable where T : ReadOnlyListBase<T, C>
+    public abstract class ReadOnlyListBase<T, C> : ReadOnlyBindingList<C> where T : ReadOnlyListBase<T, C>
     {
         protected ReadOnlyListBase() { }
 
-        public virtual T Clone() { return Utilities.DeepCopy((T)this); }
-        object ICloneable.Clone() { return Clone(); }
-
         protected virtual void DataPortal_Fetch(object criteria)
         {
             throw new NotSupportedException("DataPortal_Fetch is not implemented by " + GetType().FullName + ".");
@@ -60,7 +45,7 @@ namespace Csla
     }
 
     [Serializable]
-    public abstract class NameValueListBase<K, V> : ReadOnlyBindingList<NameValueListBase<K, V>.NameValuePair>, ICloneable
+    public abstract class NameValueListBase<K, V> : ReadOnlyBindingList<NameValueListBase<K, V>.NameValuePair>
     {
         [Serializable]
         public class NameValuePair
@@ -68,21 +53,17 @@ namespace Csla
             public NameValuePair(K key, V value) { Key = key; Value = value; }
             public K Key { get; }
             public V Value { get; }
-            public override string ToString() { return Convert.ToString(Value); }
         }
 
-        /// <summary>Criteria naming the list type, for lists fetched without further arguments.</summary>
-        [Serializable]
-        protected class Criteria : CriteriaBase
+        /// <summary>Criteria for lists fetched without further arguments.</summary>
+        protected class Criteria
         {
-            public Criteria(Type collectionType) : base(collectionType) { }
+            public Criteria(Type collectionType) { }
         }
 
         protected NameValueListBase() { }
 
         public bool ContainsKey(K key) { return GetItemByKey(key) != null; }
-
-        public bool ContainsValue(V value) { return GetItemByValue(value) != null; }
 
         /// <summary>The value for the key, or the default value when the key is missing.</summary>
         public V Value(K key)
@@ -91,40 +72,16 @@ namespace Csla
             return item == null ? default(V) : item.Value;
         }
 
-        /// <summary>The key of the first item with this value, or the default key.</summary>
-        public K Key(V value)
-        {
-            var item = GetItemByValue(value);
-            return item == null ? default(K) : item.Key;
-        }
-
-        public NameValuePair GetItemByKey(K key)
+        private NameValuePair GetItemByKey(K key)
         {
             foreach (var item in this) if (EqualityComparer<K>.Default.Equals(item.Key, key)) return item;
             return null;
         }
 
-        public NameValuePair GetItemByValue(V value)
-        {
-            foreach (var item in this) if (EqualityComparer<V>.Default.Equals(item.Value, value)) return item;
-            return null;
-        }
-
-        public virtual NameValueListBase<K, V> Clone() { return Utilities.DeepCopy(this); }
-        object ICloneable.Clone() { return Clone(); }
-
         protected virtual void DataPortal_Fetch(object criteria)
         {
             throw new NotSupportedException("DataPortal_Fetch is not implemented by " + GetType().FullName + ".");
         }
-    }
-
-    [Serializable]
-    public abstract class CriteriaBase
-    {
-        protected CriteriaBase() { }
-        protected CriteriaBase(Type type) { ObjectType = type; }
-        public Type ObjectType { get; protected set; }
     }
 
     [Serializable]
@@ -138,9 +95,5 @@ namespace Csla
         }
 
         internal void ExecuteByPortal() { DataPortal_Execute(); }
-
-        protected virtual void DataPortal_OnDataPortalInvoke(DataPortalEventArgs e) { }
-        protected virtual void DataPortal_OnDataPortalInvokeComplete(DataPortalEventArgs e) { }
-        protected virtual void DataPortal_OnDataPortalException(DataPortalEventArgs e, Exception ex) { }
     }
 }

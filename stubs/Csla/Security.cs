@@ -1,6 +1,5 @@
 // Stand-in for CSLA .NET 3.x written for this project: principal base class (Csla.Security).
 using System;
-using System.Runtime.Serialization;
 using System.Security.Principal;
 
 namespace Csla.Security
@@ -19,12 +18,8 @@ namespace Csla.Security
     }
 
     /// <summary>Thrown for a refused operation; code importing Csla writes it as Security.SecurityException.</summary>
-    [Serializable]
     public class SecurityException : System.Security.SecurityException
     {
-        public SecurityException() { }
         public SecurityException(string message) : base(message) { }
-        public SecurityException(string message, Exception innerException) : base(message, innerException) { }
-        protected SecurityException(SerializationInfo info, StreamingContext context) : base(info, context) { }
     }
 }

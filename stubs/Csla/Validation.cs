@@ -3,63 +3,36 @@ using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Linq;
-using System.Runtime.Serialization;
 using System.Text.RegularExpressions;
 
 namespace Csla.Validation
 {
     public delegate bool RuleHandler(object target, RuleArgs e);
 
-    public enum RuleSeverity { Error, Warning, Information }
-
-    [Serializable]
     public class RuleArgs
     {
         public RuleArgs(string propertyName) { PropertyName = propertyName; }
-        public RuleArgs(string propertyName, RuleSeverity severity) : this(propertyName) { Severity = severity; }
         public string PropertyName { get; }
         public string Description { get; set; }
-        public RuleSeverity Severity { get; set; } = RuleSeverity.Error;
-        public override string ToString() { return PropertyName; }
     }
 
     [Serializable]
     public class BrokenRule
     {
-        internal BrokenRule(string ruleName, string description, string property, RuleSeverity severity)
-        {
-            RuleName = ruleName; Description = description; Property = property; Severity = severity;
-        }
-        public string RuleName { get; }
-        public string Description { get; }
-        public string Property { get; }
-        public RuleSeverity Severity { get; }
-        public override string ToString() { return Description; }
+        internal BrokenRule(string description, string property) { Description = description; Property = property; }
+        internal string Description { get; }
+        internal string Property { get; }
     }
 
-    [Serializable]
     public class BrokenRulesCollection : ReadOnlyCollection<BrokenRule>
     {
         internal BrokenRulesCollection(IList<BrokenRule> list) : base(list) { }
-        public int ErrorCount { get { return this.Count(r => r.Severity == RuleSeverity.Error); } }
-        public int WarningCount { get { return this.Count(r => r.Severity == RuleSeverity.Warning); } }
-        public int InformationCount { get { return this.Count(r => r.Severity == RuleSeverity.Information); } }
-        public BrokenRule GetFirstBrokenRule(string property) { return GetFirstMessage(property, RuleSeverity.Error); }
-        public BrokenRule GetFirstMessage(string property, RuleSeverity severity)
-        {
-            return this.FirstOrDefault(r => r.Property == property && r.Severity == severity);
-        }
-        public string[] ToArray() { return this.Select(r => r.Description).ToArray(); }
-        public override string ToString() { return string.Join(Environment.NewLine, ToArray()); }
+        public override string ToString() { return string.Join(Environment.NewLine, this.Select(r => r.Description)); }
     }
 
-    [Serializable]
     public class ValidationException : Exception
     {
-        public ValidationException() { }
         public ValidationException(string message) : base(message) { }
-        public ValidationException(string message, Exception innerException) : base(message, innerException) { }
-        protected ValidationException(SerializationInfo info, StreamingContext context) : base(info, context) { }
     }
 
     /// <summary>The rules of one business object and the rules it currently breaks.</summary>
@@ -68,7 +41,7 @@ namespace Csla.Validation
     {
         private sealed class Rule
         {
-            public RuleHandler Handler; public RuleArgs Args; public int Priority; public int Order; public string Name;
+            public RuleHandler Handler; public RuleArgs Args; public int Priority; public int Order;
         }
 
         [NonSerialized] private object _target;
@@ -101,11 +74,7 @@ namespace Csla.Validation
         {
             if (handler == null) throw new ArgumentNullException(nameof(handler));
             if (args == null) throw new ArgumentNullException(nameof(args));
-            _rules.Add(new Rule
-            {
-                Handler = handler, Args = args, Priority = priority, Order = _rules.Count,
-                Name = "rule://" + handler.Method.Name + "/" + args.PropertyName
-            });
+            _rules.Add(new Rule { Handler = handler, Args = args, Priority = priority, Order = _rules.Count });
         }
 
         /// <summary>When propertyName is checked, dependantPropertyName is checked too.</summary>
@@ -116,23 +85,15 @@ namespace Csla.Validation
             if (!list.Contains(dependantPropertyName)) list.Add(dependantPropertyName);
         }
 
-        public void AddDependantProperty(string propertyName, string dependantPropertyName, bool isBidirectional)
-        {
-            AddDependantProperty(propertyName, dependantPropertyName);
-            if (isBidirectional) AddDependantProperty(dependantPropertyName, propertyName);
-        }
+        internal bool IsValid { get { return _broken.Count == 0; } }
 
-        public bool IsValid { get { return !_broken.Any(r => r.Severity == RuleSeverity.Error); } }
-
-        public BrokenRulesCollection GetBrokenRules() { return new BrokenRulesCollection(_broken.ToList()); }
+        internal BrokenRulesCollection GetBrokenRules() { return new BrokenRulesCollection(_broken.ToList()); }
 
         public void CheckRules()
         {
             _broken.Clear();
             foreach (var name in _rules.Select(r => r.Args.PropertyName).Distinct().ToList()) Run(name);
         }
-
-        public void CheckRules(string propertyName) { CheckProperty(propertyName); }
 
         /// <summary>Checks the property and its dependants; returns the names checked.</summary>
         internal List<string> CheckProperty(string propertyName)
@@ -161,28 +122,24 @@ namespace Csla.Validation
                     rule.Args.Description = (ex is System.Reflection.TargetInvocationException && ex.InnerException != null ? ex.InnerException : ex).Message;
                 }
                 if (ok) continue;
-                _broken.Add(new BrokenRule(rule.Name, string.IsNullOrEmpty(rule.Args.Description) ? rule.Name : rule.Args.Description,
-                    propertyName, rule.Args.Severity));
-                if (rule.Args.Severity == RuleSeverity.Error && !failedPriority.HasValue) failedPriority = rule.Priority;
+                _broken.Add(new BrokenRule(rule.Args.Description ?? string.Empty, propertyName));
+                if (!failedPriority.HasValue) failedPriority = rule.Priority;
             }
         }
     }
 
     public static class CommonRules
     {
-        [Serializable]
         public class MaxLengthRuleArgs : RuleArgs
         {
             public MaxLengthRuleArgs(string propertyName, int maxLength) : base(propertyName) { MaxLength = maxLength; }
-            public int MaxLength { get; }
+            internal int MaxLength { get; }
         }
 
-        [Serializable]
         public class RegExRuleArgs : RuleArgs
         {
-            public RegExRuleArgs(string propertyName, string regex) : this(propertyName, new Regex(regex)) { }
-            public RegExRuleArgs(string propertyName, Regex regex) : base(propertyName) { RegEx = regex; }
-            public Regex RegEx { get; }
+            public RegExRuleArgs(string propertyName, string regex) : base(propertyName) { RegEx = new Regex(regex); }
+            internal Regex RegEx { get; }
         }
 
         private static string Text(object target, RuleArgs e)
