@@ -1,6 +1,7 @@
 // Stand-in for Janus GridEX written for this project: the enumerations its callers name.
 // Only RowType.Record, AggregateFunction (0 = None, "Sum") and GridEXBuiltInText (iterated and
-// cast from Integer) are named by the callers; the other members are this stand-in's own.
+// cast from Integer) are named by the callers; the other enumerations type the properties that
+// GridProxy's properties dialog edits, with the values it offers.
 using System;
 
 namespace Janus.Windows.GridEX
@@ -20,7 +21,7 @@ namespace Janus.Windows.GridEX
 
     public enum AggregateFunction { None = 0, Sum = 1, Count = 2, Average = 3, Min = 4, Max = 5 }
 
-    public enum RowType { Record = 0, NewRecord = 1, GroupHeader = 2, GroupFooter = 3, TotalRow = 4 }
+    public enum RowType { Record = 0, NewRecord = 1 }
 
     public enum InheritableBoolean { False = 0, True = 1, Default = 2 }
 
@@ -56,8 +57,4 @@ namespace Janus.Windows.GridEX
     public enum GroupMode { Default = 0, Collapsed = 1, Expanded = 2 }
 
     public enum GroupTotals { Default = 0, Never = 1, Always = 2, ExpandedGroup = 3 }
-
-    public enum TextAlignment { Empty = 0, Near = 1, Center = 2, Far = 3 }
-
-    public enum EditType { TextBox = 0, NoEdit = 1 }
 }

@@ -1,10 +1,8 @@
-// Stand-in for Janus GridEX written for this project: rows, cells, format styles, built-in texts
-// and the FormattingRow event arguments.
+// Stand-in for Janus GridEX written for this project: rows, cells, the format style, built-in
+// texts and the FormattingRow event arguments.
 using System;
 using System.Collections.Generic;
-using System.ComponentModel;
 using System.Drawing;
-using System.Windows.Forms;
 
 namespace Janus.Windows.GridEX
 {
@@ -13,7 +11,7 @@ namespace Janus.Windows.GridEX
     /// <summary>Arguments of GridEX.FormattingRow: the row about to be shown.</summary>
     public class RowLoadEventArgs : EventArgs
     {
-        public RowLoadEventArgs(GridEXRow row) { Row = row; }
+        internal RowLoadEventArgs(GridEXRow row) { Row = row; }
 
         public GridEXRow Row { get; }
     }
@@ -22,7 +20,6 @@ namespace Janus.Windows.GridEX
     public class GridEXRow
     {
         private GridEXCellCollection cells;
-        private GridEXFormatStyle rowStyle;
 
         internal GridEXRow(GridEX grid, int rowIndex, object dataRow, RowType rowType)
         {
@@ -32,10 +29,10 @@ namespace Janus.Windows.GridEX
             RowType = rowType;
         }
 
-        public GridEX GridEX { get; }
+        internal GridEX GridEX { get; }
 
         /// <summary>Index of the row in the grid (the order shown).</summary>
-        public int RowIndex { get; }
+        internal int RowIndex { get; }
 
         /// <summary>The bound item: a DataRowView for a DataTable, the object itself for a list.</summary>
         public object DataRow { get; }
@@ -49,27 +46,10 @@ namespace Janus.Windows.GridEX
 
         public GridEXCellCollection Cells => cells ?? (cells = new GridEXCellCollection(this));
 
-        /// <summary>Colours and font of the whole row, set from FormattingRow.</summary>
-        public GridEXFormatStyle RowStyle
-        {
-            get
-            {
-                if (rowStyle == null)
-                {
-                    rowStyle = new GridEXFormatStyle();
-                    rowStyle.Changed += (s, e) => GridEX.InvalidateRow(RowIndex);
-                }
-                return rowStyle;
-            }
-            set { rowStyle = value; GridEX.InvalidateRow(RowIndex); }
-        }
-
-        internal bool HasRowStyle => rowStyle != null;
-
         internal GridEXCell FindCell(GridEXColumn column) => cells?.Find(column);
     }
 
-    /// <summary>The cells of a row, by column key, column index or column.</summary>
+    /// <summary>The cells of a row, by column key.</summary>
     public class GridEXCellCollection
     {
         private readonly GridEXRow row;
@@ -77,26 +57,14 @@ namespace Janus.Windows.GridEX
 
         internal GridEXCellCollection(GridEXRow row) { this.row = row; }
 
-        public int Count => row.GridEX.RootTable?.Columns.Count ?? 0;
-
         public GridEXCell this[string key]
         {
             get
             {
-                var column = row.GridEX.RootTable?.Columns[key];
+                var column = row.GridEX.RootTable?.Columns.Find(key);
                 if (column == null) throw new ArgumentException("No column with the key '" + key + "'.", nameof(key));
-                return this[column];
-            }
-        }
-
-        public GridEXCell this[int index] => this[row.GridEX.RootTable.Columns[index]];
-
-        public GridEXCell this[GridEXColumn column]
-        {
-            get
-            {
                 GridEXCell cell;
-                if (!cells.TryGetValue(column, out cell)) cells[column] = cell = new GridEXCell(row, column);
+                if (!cells.TryGetValue(column, out cell)) cells[column] = cell = new GridEXCell(row);
                 return cell;
             }
         }
@@ -108,108 +76,26 @@ namespace Janus.Windows.GridEX
         }
     }
 
-    /// <summary>One cell: its value, and the image and style shown with it.</summary>
+    /// <summary>One cell: the image shown with its value.</summary>
     public class GridEXCell
     {
+        private readonly GridEXRow row;
         private Image image;
-        private GridEXFormatStyle formatStyle;
 
-        internal GridEXCell(GridEXRow row, GridEXColumn column)
-        {
-            Row = row;
-            Column = column;
-        }
-
-        public GridEXRow Row { get; }
-
-        public GridEXColumn Column { get; }
-
-        public object Value
-        {
-            get { return Row.GridEX.GetCellValue(Row.RowIndex, Column, false); }
-            set { Row.GridEX.SetCellValue(Row.RowIndex, Column, value); }
-        }
-
-        /// <summary>The value as the grid shows it, after FormatString.</summary>
-        public string Text => Convert.ToString(Row.GridEX.GetCellValue(Row.RowIndex, Column, true));
+        internal GridEXCell(GridEXRow row) { this.row = row; }
 
         /// <summary>Drawn at the left of the cell, before its text.</summary>
         public Image Image
         {
             get { return image; }
-            set { image = value; Row.GridEX.InvalidateRow(Row.RowIndex); }
+            set { image = value; row.GridEX.InvalidateRow(row.RowIndex); }
         }
-
-        public GridEXFormatStyle FormatStyle
-        {
-            get
-            {
-                if (formatStyle == null)
-                {
-                    formatStyle = new GridEXFormatStyle();
-                    formatStyle.Changed += (s, e) => Row.GridEX.InvalidateRow(Row.RowIndex);
-                }
-                return formatStyle;
-            }
-            set { formatStyle = value; Row.GridEX.InvalidateRow(Row.RowIndex); }
-        }
-
-        internal bool HasFormatStyle => formatStyle != null;
     }
 
-    /// <summary>Colours and font of a part of the grid; empty members leave the grid's own.</summary>
-    [TypeConverter(typeof(ExpandableObjectConverter))]
+    /// <summary>Colours and font of a part of the grid; only GridProxy's properties dialog shows
+    /// these, and the stand-in holds no settings in them.</summary>
     public class GridEXFormatStyle
     {
-        private Color backColor = Color.Empty;
-        private Color foreColor = Color.Empty;
-        private Font font;
-        private TextAlignment textAlignment;
-
-        public event EventHandler Changed;
-
-        public Color BackColor
-        {
-            get { return backColor; }
-            set { backColor = value; OnChanged(); }
-        }
-
-        public Color ForeColor
-        {
-            get { return foreColor; }
-            set { foreColor = value; OnChanged(); }
-        }
-
-        public Font Font
-        {
-            get { return font; }
-            set { font = value; OnChanged(); }
-        }
-
-        public TextAlignment TextAlignment
-        {
-            get { return textAlignment; }
-            set { textAlignment = value; OnChanged(); }
-        }
-
-        private void OnChanged() => Changed?.Invoke(this, EventArgs.Empty);
-
-        /// <summary>Copies the members that are set onto a DataGridView style.</summary>
-        internal void ApplyTo(DataGridViewCellStyle style, bool asSelection = false)
-        {
-            if (!backColor.IsEmpty)
-            {
-                if (asSelection) style.SelectionBackColor = backColor; else style.BackColor = backColor;
-            }
-            if (!foreColor.IsEmpty)
-            {
-                if (asSelection) style.SelectionForeColor = foreColor; else style.ForeColor = foreColor;
-            }
-            if (font != null && !asSelection) style.Font = font;
-            if (textAlignment != TextAlignment.Empty && !asSelection) style.Alignment = GridEX.ToAlignment(textAlignment);
-        }
-
-        public override string ToString() => string.Empty;
     }
 
     /// <summary>The texts the grid shows itself, by GridEXBuiltInText; each starts as its English text.</summary>

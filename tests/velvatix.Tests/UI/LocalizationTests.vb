@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.Windows.Forms
 Imports ComponentFactory.Krypton.Toolkit
 Imports velvatix.Helper
@@ -46,18 +47,19 @@ Public Class LocalizationTests
 
     <Fact>
     Public Sub GridColumnsTakeTheUsersCaptionAndDebugModeShowsKeys()
-        Dim grid As New Janus.Windows.GridEX.GridEX
-        grid.RootTable = New Janus.Windows.GridEX.GridEXTable
-        grid.RootTable.Columns.Add(New Janus.Windows.GridEX.GridEXColumn With {.Key = "txtNOTDIRTY"})
-        grid.RootTable.Columns.Add(New Janus.Windows.GridEX.GridEXColumn With {.Key = "ANAL_A1", .Caption = "Area"})
-        grid.RootTable.Columns.Add(New Janus.Windows.GridEX.GridEXColumn With {.Key = "OD"})
+        Dim fields As New DataTable
+        fields.Columns.Add("txtNOTDIRTY")
+        fields.Columns.Add("ANAL_A1")
+        fields.Columns.Add("OD")
+        Dim grid As New Janus.Windows.GridEX.GridEX With {.DataSource = fields}
+        grid.RootTable.Columns.Single(Function(c) c.Key = "ANAL_A1").Caption = "Area"
         SatResourceProxy.UserVocabulary("Orders.OD") = "Clerk"
         Try
             Localization.Localize(grid, "Orders")
             Assert.Equal({"Nothing has been changed.", "Area", "Clerk"}, grid.RootTable.Columns.Cast(Of Janus.Windows.GridEX.GridEXColumn).Select(Function(c) c.Caption))
             Context.velvatixContext.DebugMode = True
             Localization.Localize(grid, "Orders")
-            Assert.Equal("txtNOTDIRTY", grid.RootTable.Columns(0).Caption)
+            Assert.Equal("txtNOTDIRTY", grid.RootTable.Columns.First.Caption)
         Finally
             Context.velvatixContext.DebugMode = False
             SatResourceProxy.UserVocabulary.Remove("Orders.OD")

@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Drawing
 Imports System.IO
@@ -40,8 +41,31 @@ Public Class WFIQUITests
         WFIInfoList.InvalidateCache()
     End Sub
 
+    ''' <summary>
+    ''' The grid's column with the key, found as the project's code finds columns: by going through them.
+    ''' </summary>
+    Private Shared Function Column(ByVal grid As GridEX, ByVal key As String) As GridEXColumn
+        Return grid.RootTable.Columns.Single(Function(c) c.Key = key)
+    End Function
+
+    ''' <summary>
+    ''' The rows and columns that the user sees, clicks and sizes.
+    ''' </summary>
+    Private Shared Function Shown(ByVal grid As GridEX) As DataGridView
+        Return grid.Controls.OfType(Of DataGridView).Single
+    End Function
+
+    ''' <summary>
+    ''' Makes the row current, as the user's click on it does.
+    ''' </summary>
+    Private Shared Sub ClickRow(ByVal grid As GridEX, ByVal row As Integer)
+        Dim rows As DataGridView = Shown(grid)
+        rows.CurrentCell = rows(rows.CurrentCell.ColumnIndex, row)
+    End Sub
+
     Private Shared Function StatusColor(ByVal screen As WFIQUI, ByVal row As Integer) As Color
-        Dim image As Bitmap = DirectCast(screen.GridEX1.GetRow(row).Cells("WitStatus").Image, Bitmap)
+        ClickRow(screen.GridEX1, row)
+        Dim image As Bitmap = DirectCast(screen.GridEX1.CurrentRow.Cells("WitStatus").Image, Bitmap)
         Return image.GetPixel(image.Width \ 2, image.Height \ 2)
     End Function
 
@@ -69,7 +93,7 @@ Public Class WFIQUITests
             Dim screen As WFIQUI = DirectCast(host.OpenParts.Single, WFIQUI)
             Application.DoEvents()
             Assert.Equal(4, screen.GridEX1.RowCount)
-            Assert.Equal("Status", screen.GridEX1.RootTable.Columns("WitStatus").Caption)
+            Assert.Equal("Status", Column(screen.GridEX1, "WitStatus").Caption)
             Assert.Equal(Color.Red.ToArgb, StatusColor(screen, 0).ToArgb)
             Assert.Equal(Color.Green.ToArgb, StatusColor(screen, 1).ToArgb)
             Assert.Equal(Color.White.ToArgb, StatusColor(screen, 2).ToArgb)
@@ -93,7 +117,7 @@ Public Class WFIQUITests
             Dim recorder As New RecordingHost
             screen.WireUpTo(recorder)
             screen.GridEX1.Select()
-            screen.GridEX1.CurrentColumn = screen.GridEX1.RootTable.Columns("WitRef")
+            screen.GridEX1.CurrentColumn = Column(screen.GridEX1, "WitRef")
             Raise(screen.GridEX1, "OnKeyDown", New KeyEventArgs(Keys.F1))
             Assert.Equal({"Help"}, recorder.Commands)
             Assert.Equal("WFIQUI.WitRef", recorder.Args.Single.ID)
@@ -110,7 +134,7 @@ Public Class WFIQUITests
             screen.WireUpTo(host)
             window.Controls.Add(screen)
             window.Show()
-            screen.GridEX1.Row = 1
+            ClickRow(screen.GridEX1, 1)
             Examine(screen)
             Assert.Empty(host.Messages)
             Queue("DONE")
@@ -138,15 +162,15 @@ Public Class WFIQUITests
                 window.Controls.Add(screen)
                 window.Show()
                 Assert.Equal(InheritableBoolean.False, screen.GridEX1.AllowEdit)
-                screen.GridEX1.RootTable.Columns("WitDesc").Width = 250
-                screen.GridEX1.RootTable.Columns("WitUser").Visible = False
+                Shown(screen.GridEX1).Columns("WitDesc").Width = 250
+                Column(screen.GridEX1, "WitUser").Visible = False
                 screen.CmsGridEx1.cmnSaveLayout.PerformClick()
             End Using
             Using window As New Form, screen As New WFIQUI(Nothing)
                 window.Controls.Add(screen)
                 window.Show()
-                Assert.Equal(250, screen.GridEX1.RootTable.Columns("WitDesc").Width)
-                Assert.False(screen.GridEX1.RootTable.Columns("WitUser").Visible)
+                Assert.Equal(250, Shown(screen.GridEX1).Columns("WitDesc").Width)
+                Assert.False(Column(screen.GridEX1, "WitUser").Visible)
                 Assert.Equal(InheritableBoolean.False, screen.GridEX1.AllowEdit)
                 Assert.Equal(2, screen.GridEX1.RowCount)
             End Using
@@ -207,7 +231,7 @@ Public Class WFIQUITests
 
     <Fact>
     Public Sub GridProxyChangesAGridsSettingsThroughThePropertiesDialog()
-        Dim grid As New GridEX With {.RootTable = New GridEXTable}
+        Dim grid As New GridEX With {.DataSource = New DataTable}
         WhenShown(Of PropertiesDialog)(Sub(d)
                                            Dim settings = System.ComponentModel.TypeDescriptor.GetProperties(d.PropertyGrid1.SelectedObject)
                                            settings("AlternatingColors").SetValue(d.PropertyGrid1.SelectedObject, True)
