@@ -55,4 +55,29 @@ Public Module Session
         Return velvatix.UsrMan.velvatixPrincipal.Login(user, password)
     End Function
 
+    ''' <summary>
+    ''' As the super user: a new group whose role rights are N by default, blank but for the flags
+    ''' given as "ACTION=Y" or "ACTION=N", and its user "group1" with the password pw, logged in.
+    ''' </summary>
+    Public Function LoginInNewGroup(ByVal group As String, ByVal ParamArray flags() As String) As Boolean
+        Assert.True(LoginAs("VELVATIX", SuperUserPassword))
+        Dim role As velvatix.UsrMan.OG = velvatix.UsrMan.OG.NewOG(group)
+        role.RoleName = group
+        role.Save()
+        Dim record As Char() = ("N" & New String(" "c, 80)).ToCharArray
+        For Each flag As String In flags
+            record(velvatix.UsrMan.OPDictionary.Position(flag.Split("="c)(0)) + 1) = flag.Last
+        Next
+        Dim rights As velvatix.UsrMan.OP = velvatix.UsrMan.OP.NewOP(group, "***")
+        rights.OPDATA = New String(record)
+        rights.DefaultPermission = "N"
+        rights.Save()
+        Dim user As velvatix.UsrMan.OD = velvatix.UsrMan.OD.NewOD(group & "1")
+        user.Name = group
+        user.RoleId = group
+        user.Password = "pw"
+        user.Save()
+        Return LoginAs(group & "1", "pw")
+    End Function
+
 End Module

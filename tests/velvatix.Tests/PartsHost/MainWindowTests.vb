@@ -122,20 +122,7 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub APartTheUserMayNotUseIsRefused()
-        Assert.True(LoginAs("VELVATIX", SuperUserPassword))
-        Dim group As OG = OG.NewOG("NR")
-        group.RoleName = "No rights"
-        group.Save()
-        Dim rights As OP = OP.NewOP("NR", "***")
-        rights.OPDATA = New String("N"c, 81)
-        rights.DefaultPermission = "N"
-        rights.Save()
-        Dim user As OD = OD.NewOD("NR1")
-        user.Name = "No rights"
-        user.RoleId = "NR"
-        user.Password = "pw"
-        user.Save()
-        Assert.True(LoginAs("NR1", "pw"))
+        Assert.True(LoginInNewGroup("NR"))
         Using host As New MainWindow(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Menu.xml")))
             host.Show()
             WhenShown(Of Form)(Sub(box) box.Close())

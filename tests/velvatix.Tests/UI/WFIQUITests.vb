@@ -183,22 +183,7 @@ Public Class WFIQUITests
     <Fact>
     Public Sub ColumnsAreHiddenFromAUserWhoMayNotSeeTheQueuesFields()
         Queue("DONE")
-        Assert.True(LoginAs("VELVATIX", SuperUserPassword))
-        Dim group As OG = OG.NewOG("WQ")
-        group.RoleName = "Queue readers"
-        group.Save()
-        Dim record As Char() = ("N" & New String(" "c, 80)).ToCharArray
-        record(OPDictionary.Position("VELVATIX.BO.WF.WFI.EXAMINE") + 1) = "Y"c
-        Dim rights As OP = OP.NewOP("WQ", "***")
-        rights.OPDATA = New String(record)
-        rights.DefaultPermission = "N"
-        rights.Save()
-        Dim user As OD = OD.NewOD("WQ1")
-        user.Name = "Queue reader"
-        user.RoleId = "WQ"
-        user.Password = "pw"
-        user.Save()
-        Assert.True(LoginAs("WQ1", "pw"))
+        Assert.True(LoginInNewGroup("WQ", "VELVATIX.BO.WF.WFI.EXAMINE=Y"))
         Using window As New Form, screen As New WFIQUI(Nothing)
             window.Controls.Add(screen)
             window.Show()

@@ -20,23 +20,7 @@ Public Class PermissionTests
 
     <Fact>
     Public Sub ABlankFlagFallsBackToItsFamilyAndNOverridesIt()
-        Assert.True(LoginAs("VELVATIX", SuperUserPassword))
-        Dim group As OG = OG.NewOG("PF")
-        group.RoleName = "Family"
-        group.Save()
-        Dim record As Char() = ("N" & New String(" "c, 80)).ToCharArray
-        record(OPDictionary.Position("VELVATIX.BO.DM.DOL") + 1) = "Y"c
-        record(OPDictionary.Position("VELVATIX.BO.DM.DOL.DELETE") + 1) = "N"c
-        Dim rights As OP = OP.NewOP("PF", "***")
-        rights.OPDATA = New String(record)
-        rights.DefaultPermission = "N"
-        rights.Save()
-        Dim user As OD = OD.NewOD("PF1")
-        user.Name = "Family user"
-        user.RoleId = "PF"
-        user.Password = "pw"
-        user.Save()
-        Assert.True(LoginAs("PF1", "pw"))
+        Assert.True(LoginInNewGroup("PF", "VELVATIX.BO.DM.DOL=Y", "VELVATIX.BO.DM.DOL.DELETE=N"))
         Assert.True(Permission.isPermited("velvatix.BO.DM.DOL.Amend"))
         Assert.False(Permission.isPermited("velvatix.BO.DM.DOL.Delete"))
         Assert.False(Permission.isPermited("velvatix.BO.WF.WFI"))
