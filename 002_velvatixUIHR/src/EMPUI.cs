@@ -13,6 +13,8 @@ namespace velvatix.UI.HR
         public EMPUI()
         {
             InitializeComponent();
+            // No business object gives the key, so the screen names its own.
+            SecurityKey = "velvatix.BO.HR.EMP";
         }
 
         public override string PartTitle

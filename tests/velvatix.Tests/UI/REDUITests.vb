@@ -97,9 +97,12 @@ Public Class REDUITests
         Assert.True(LoginAs(user, password))
         Dim shown As String = Nothing
         Try
-            Using window As New Form, screen As New REDUI
-                window.Controls.Add(screen)
-                window.Show()
+            Using host As New velvatix.PartsHost.MainWindow(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Menu.xml")))
+                host.Show()
+                Using WhenShown(Of Form)(Sub(box) box.Close())
+                    host.LaunchCmd("RED", Nothing)
+                End Using
+                Dim screen As REDUI = DirectCast(host.OpenParts.Single, REDUI)
                 Dim label As KryptonLabel = screen.WP.Controls.OfType(Of KryptonLabel).Single(Function(l) l.Name = "InvPrefixLabel")
                 Dim caption As String = label.Text
                 Using WhenShown(Of PS.TranslationDialog)(Sub(d)

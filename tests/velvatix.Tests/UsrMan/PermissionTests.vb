@@ -30,11 +30,12 @@ Public Class PermissionTests
     End Sub
 
     <Fact>
-    Public Sub TheSuperUserMayRunUserManagementOnly()
+    Public Sub TheSuperUserMayRunUserManagementAndOpenTheScreensWithoutTheirCommands()
         Assert.True(LoginAs("VELVATIX", SuperUserPassword))
         Assert.True(Permission.isPermited("velvatix.UsrMan.OD.Create"))
         Assert.True(Permission.isPermited("velvatix.UsrMan.OD.ResetPassword"))
-        Assert.False(Permission.isPermited("velvatix.BO.WF.WFI"))
+        Assert.True(Permission.isPermited("velvatix.BO.WF.WFI"))
+        Assert.False(Permission.isPermited("velvatix.BO.WF.WFI.Examine"))
         Assert.False(Permission.isPermited(String.Empty))
         velvatixPrincipal.Logout()
     End Sub
