@@ -16,7 +16,9 @@ Public Class UIFieldAuthorizator
         If owner Is Nothing OrElse grid.RootTable Is Nothing Then Return
         Dim key As String = DirectCast(owner, UIPart).SecurityKey
         For Each column As GridEXColumn In grid.RootTable.Columns
-            If Not UsrMan.Permission.isPermited($"{key}.{column.Key}") Then column.Visible = False
+            Dim field As String = $"{key}.{column.Key}"
+            If UsrMan.OPDictionary.Position(field.ToUpper) = UsrMan.OPDictionary.Position(key.ToUpper) Then field = key
+            If Not UsrMan.Permission.isPermited(field) Then column.Visible = False
         Next
     End Sub
 

@@ -193,6 +193,18 @@ Public Class WFIQUITests
     End Sub
 
     <Fact>
+    Public Sub TheSuperUserSeesTheQueuesColumnsUnderTheScreensOwnRight()
+        Queue("DONE")
+        Assert.True(LoginAs("VELVATIX", SuperUserPassword))
+        Using window As New Form, screen As New WFIQUI(Nothing)
+            window.Controls.Add(screen)
+            window.Show()
+            Assert.All(screen.GridEX1.RootTable.Columns, Sub(c) Assert.True(c.Visible, c.Key))
+        End Using
+        velvatixPrincipal.Logout()
+    End Sub
+
+    <Fact>
     Public Sub AColumnSetStoredIsReadBackSortedThroughGridInitialLayoutAndRemoved()
         Assert.True(LoginAs("USR", "velvatix"))
         Dim columns As New List(Of GridExCol) From {
