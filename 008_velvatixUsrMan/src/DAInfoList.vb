@@ -34,13 +34,15 @@ Public Class DAInfoList
         adp.Fill(_dt, DA.GetBO(bo.Code))
       End If
     Next
-    ' Drops the CSLA status columns that ObjectAdapter copies.
-    _dt.Columns.Remove("IsNew")
-    _dt.Columns.Remove("IsValid")
-    _dt.Columns.Remove("IsSavable")
-    _dt.Columns.Remove("IsDeleted")
-    _dt.Columns.Remove("IsDirty")
-    _dt.Columns.Remove("BrokenRulesCollection")
+    ' Drops the CSLA status columns that ObjectAdapter copies with the first filled row.
+    If _dt.Columns.Contains("IsNew") Then
+      _dt.Columns.Remove("IsNew")
+      _dt.Columns.Remove("IsValid")
+      _dt.Columns.Remove("IsSavable")
+      _dt.Columns.Remove("IsDeleted")
+      _dt.Columns.Remove("IsDirty")
+      _dt.Columns.Remove("BrokenRulesCollection")
+    End If
     _dt.WriteXml(FileName)
     Return _dt.Rows.Count
 

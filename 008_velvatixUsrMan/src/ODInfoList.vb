@@ -22,13 +22,16 @@ Public Class ODInfoList
                 Adapter.Fill(dsTransferOut, OD.GetOD(odInf.Code))
             End If
         Next
-        ' Drops the object-state columns so the file carries only the record's own fields.
-        dsTransferOut.Columns.Remove("IsNew")
-        dsTransferOut.Columns.Remove("IsValid")
-        dsTransferOut.Columns.Remove("IsSavable")
-        dsTransferOut.Columns.Remove("IsDeleted")
-        dsTransferOut.Columns.Remove("IsDirty")
-        dsTransferOut.Columns.Remove("BrokenRulesCollection")
+        ' Drops the object-state columns, which come with the first filled row, so the file
+        ' carries only the record's own fields.
+        If dsTransferOut.Columns.Contains("IsNew") Then
+            dsTransferOut.Columns.Remove("IsNew")
+            dsTransferOut.Columns.Remove("IsValid")
+            dsTransferOut.Columns.Remove("IsSavable")
+            dsTransferOut.Columns.Remove("IsDeleted")
+            dsTransferOut.Columns.Remove("IsDirty")
+            dsTransferOut.Columns.Remove("BrokenRulesCollection")
+        End If
         dsTransferOut.WriteXml(FileName)
         Return dsTransferOut.Rows.Count
     End Function

@@ -334,8 +334,8 @@ Public Class OG
 
     Private Sub FetchObject(ByVal dr As SafeDataReader)
 
-        ' One row is expected, and only the first row is read.
-        dr.Read()
+        ' One row is expected, and only the first row is read. With none, the fields stay empty.
+        If Not dr.Read() Then Return
         _roleId = dr.GetString("INS_KEY").Trim
         _data = dr.GetString("SUN_DATA").Trim
         ' The role name keeps leading spaces (TrimEnd only). The other text fields are trimmed

@@ -24,12 +24,14 @@ Public Class OGInfoList
                 Adapter.Fill(dsTransferOut, OG.GetBO(ogInf.Code))
             End If
         Next
-        dsTransferOut.Columns.Remove("IsNew")
-        dsTransferOut.Columns.Remove("IsValid")
-        dsTransferOut.Columns.Remove("IsSavable")
-        dsTransferOut.Columns.Remove("IsDeleted")
-        dsTransferOut.Columns.Remove("IsDirty")
-        dsTransferOut.Columns.Remove("BrokenRulesCollection")
+        If dsTransferOut.Columns.Contains("IsNew") Then
+            dsTransferOut.Columns.Remove("IsNew")
+            dsTransferOut.Columns.Remove("IsValid")
+            dsTransferOut.Columns.Remove("IsSavable")
+            dsTransferOut.Columns.Remove("IsDeleted")
+            dsTransferOut.Columns.Remove("IsDirty")
+            dsTransferOut.Columns.Remove("BrokenRulesCollection")
+        End If
         dsTransferOut.WriteXml(FileName)
         Return dsTransferOut.Rows.Count
     End Function

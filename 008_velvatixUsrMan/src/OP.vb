@@ -82,7 +82,7 @@ Public ReadOnly Property Dtb() As String
         ' Property is allowed to be set always after building in BO methods. Both constructors and setters
         Set(value As String)
             If Not _defaultPermission.Equals((StrUtilities.NZ(value, String.Empty))) Then
-                _defaultPermission = value
+                _defaultPermission = If(value, String.Empty)
                 PropertyHasChanged("DefaultPermission")
             End If
         End Set
@@ -172,7 +172,7 @@ Public ReadOnly Property Dtb() As String
         ValidationRules.AddRule(AddressOf CommonRules.StringMaxLength, New CommonRules.MaxLengthRuleArgs("RoleId", 5))
         ValidationRules.AddRule(AddressOf CommonRules.StringMaxLength, New CommonRules.MaxLengthRuleArgs("Dtb", 3))
         ValidationRules.AddRule(AddressOf CommonRules.StringRequired, "DefaultPermission")
-        ValidationRules.AddRule(AddressOf CommonRules.RegExMatch, New CommonRules.RegExRuleArgs("DefaultPermission", "[Y,y,N,n]"))
+        ValidationRules.AddRule(AddressOf CommonRules.RegExMatch, New CommonRules.RegExRuleArgs("DefaultPermission", "^[YyNn]$"))
     End Sub
 
     Protected Overrides Sub AddBusinessRules()
@@ -601,7 +601,7 @@ Public ReadOnly Property Pos() As Integer
 
     Private Sub AddSharedCommonRules()
         ' A flag is a single Y or N in either case, or blank for not set.
-        ValidationRules.AddRule(AddressOf CommonRules.RegExMatch, New CommonRules.RegExRuleArgs("Permission", "^[Y,y,N,n]{1}$|^\s*$"))
+        ValidationRules.AddRule(AddressOf CommonRules.RegExMatch, New CommonRules.RegExRuleArgs("Permission", "^[YyNn]$|^\s*$"))
 
     End Sub
 

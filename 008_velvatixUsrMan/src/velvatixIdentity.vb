@@ -68,7 +68,7 @@ Friend Class velvatixIdentity
 
     Public Shared Function GetIdentity(ByVal username As String, ByVal password As String) As velvatixIdentity
 
-        If username = "VELVATIX" AndAlso password = "SUPERUSER_PASSWORD_PLACEHOLDER" AndAlso Not ExistsSuperUser() Then
+        If username = "VELVATIX" AndAlso String.Equals(password, System.Configuration.ConfigurationManager.AppSettings("SuperUserPassword")) AndAlso Not ExistsSuperUser() Then
             Dim velvatixId As New velvatixIdentity
             velvatixId._userID = "VELVATIX"
             velvatixId._IsAuthenticated = True
@@ -81,7 +81,7 @@ Friend Class velvatixIdentity
 
     Public Shared Function GetIdentityOpenLDAP(ByVal username As String, ByVal password As String, ByVal Path As String) As velvatixIdentity
 
-        If username = "VELVATIX" AndAlso password = "SUPERUSER_PASSWORD_PLACEHOLDER" AndAlso Not ExistsSuperUser() Then
+        If username = "VELVATIX" AndAlso String.Equals(password, System.Configuration.ConfigurationManager.AppSettings("SuperUserPassword")) AndAlso Not ExistsSuperUser() Then
             Dim velvatixId As New velvatixIdentity
             velvatixId._userID = "VELVATIX"
             velvatixId._IsAuthenticated = True
@@ -133,7 +133,7 @@ Friend Class velvatixIdentity
 
     Public Shared Function GetIdentityAD(ByVal username As String, ByVal password As String, ByVal domain As String, ByVal _path As String) As velvatixIdentity
 
-        If username = "VELVATIX" AndAlso password = "SUPERUSER_PASSWORD_PLACEHOLDER" AndAlso Not ExistsSuperUser() Then
+        If username = "VELVATIX" AndAlso String.Equals(password, System.Configuration.ConfigurationManager.AppSettings("SuperUserPassword")) AndAlso Not ExistsSuperUser() Then
             Dim velvatixId As New velvatixIdentity
             velvatixId._userID = "VELVATIX"
             velvatixId._IsAuthenticated = True
@@ -155,9 +155,9 @@ Friend Class velvatixIdentity
                 End If
                 If Not MappedUserCheck.Exists(velvatixId._userID) Then ExceptionThower.SecurityStop("Cannot find a Phoebus user, associated with the login '{0}'. Please contact Phoebus Admin", username)
                 If .Contains("UserName") Then
-                    velvatixId._Name = Nz(CStr(Searchresult.GetDirectoryEntry.Properties("UserName").Value), System.Text.RegularExpressions.Regex.Match(username, "(?<=cn\=)[^,]+").Value)
+                    velvatixId._Name = Nz(CStr(Searchresult.GetDirectoryEntry.Properties("UserName").Value), System.Text.RegularExpressions.Regex.Match(username, "[^\\]+", System.Text.RegularExpressions.RegexOptions.RightToLeft).Value)
                 Else
-                    velvatixId._Name = System.Text.RegularExpressions.Regex.Match(username, "(?<=cn\=)[^,]+").Value
+                    velvatixId._Name = System.Text.RegularExpressions.Regex.Match(username, "[^\\]+", System.Text.RegularExpressions.RegexOptions.RightToLeft).Value
                 End If
                 If .Contains("EmployeeCode") Then velvatixId._employeeCode = Nz(CStr(Searchresult.GetDirectoryEntry.Properties("EmployeeCode").Value), String.Empty)
                 If .Contains("Email") Then velvatixId._email = Nz(CStr(Searchresult.GetDirectoryEntry.Properties("Email").Value), String.Empty)
@@ -173,6 +173,7 @@ Friend Class velvatixIdentity
 
 
     Public Shared Function AuthenticateUserAD(ByVal domain As String, ByVal username As String, ByVal pass As String, ByVal _path As String, ByRef pDirectoryEntry As System.DirectoryServices.SearchResult) As Boolean
+        If String.IsNullOrEmpty(pass) Then Return False
         Dim domainPath As String = domain & "\" & username
         Dim dirEntry As System.DirectoryServices.DirectoryEntry = New System.DirectoryServices.DirectoryEntry(_path, domainPath, pass)
         Dim o As Object
@@ -294,7 +295,7 @@ Friend Class velvatixIdentity
 
         emailUser = username
         emailClient = My.Computer.Name
-        If velvatixContext.IsWebClient Then emailClient = System.Web.HttpContext.Current.Request.UrlReferrer.ToString
+        If velvatixContext.IsWebClient AndAlso System.Web.HttpContext.Current.Request.UrlReferrer IsNot Nothing Then emailClient = System.Web.HttpContext.Current.Request.UrlReferrer.ToString
         emailBody = String.Format("Client login to Phoebus server {0} from {1} at {2:yyyy-MM-dd HH:mm:ss} as user id {3} ",
             Database.DefaultDB,
             emailClient,

@@ -7,8 +7,8 @@ Public Class velvatixPrincipal
     Inherits BusinessPrincipalBase
 
     ''' <summary>
-    ''' _trial is Shared, so one count covers every attempt in the process, not each user. Only
-    ''' Logout resets it, and a successful login does not.
+    ''' _trial is Shared, so one count covers every attempt in the process, not each user. Logout
+    ''' and a successful login reset it.
     ''' </summary>
     Private Const maxTrial As Integer = 3
     Private Shared _trial As Integer = 0
@@ -32,10 +32,11 @@ Public Class velvatixPrincipal
         End If
         ' The count goes up before credentials are checked: attempts 1 to 3 go ahead and the
         ' 4th throws without checking the password.
-        _trial += 1
+        Threading.Interlocked.Increment(_trial)
         If _trial > maxTrial Then Throw New System.Exception("You have entered a wrong password 3 times. Please contact Admin")
         Dim identity As velvatixIdentity = velvatixIdentity.GetIdentity(username, password)
         If identity.IsAuthenticated Then
+            _trial = 0
             Dim principal As New velvatixPrincipal(identity)
             ApplicationContext.User = principal
             ' Permission.isPermited reads "_Principal_" from the client context, and it
@@ -50,10 +51,11 @@ Public Class velvatixPrincipal
     ''' Shares the attempt counter with Login and LoginLDAP.
     ''' </summary>
     Public Shared Function LoginOpenLDAP(ByVal username As String, ByVal password As String, ByVal path As String) As Boolean
-        _trial += 1
+        Threading.Interlocked.Increment(_trial)
         If _trial > maxTrial Then Throw New System.Exception("You have entered a wrong password 3 times. Please contact Admin")
         Dim identity As velvatixIdentity = velvatixIdentity.GetIdentityOpenLDAP(username, password, path)
         If identity.IsAuthenticated Then
+            _trial = 0
             Dim principal As New velvatixPrincipal(identity)
             ApplicationContext.User = principal
             ApplicationContext.ClientContext.Item("_Principal_") = principal
@@ -63,10 +65,11 @@ Public Class velvatixPrincipal
     End Function
 
     Public Shared Function LoginLDAP(ByVal username As String, ByVal password As String, ByVal domain As String, ByVal path As String) As Boolean
-        _trial += 1
+        Threading.Interlocked.Increment(_trial)
         If _trial > maxTrial Then Throw New System.Exception("You have entered a wrong password 3 times. Please contact Admin")
         Dim identity As velvatixIdentity = velvatixIdentity.GetIdentityAD(username, password, domain, path)
         If identity.IsAuthenticated Then
+            _trial = 0
             Dim principal As New velvatixPrincipal(identity)
             ApplicationContext.User = principal
             ApplicationContext.ClientContext.Item("_Principal_") = principal

@@ -25,6 +25,7 @@ Public Class DataAccessGroupTests
         group.Save()
         Assert.Empty(DA.GetDA("DM1").Roles)
         Assert.Equal("Group DM1", DAInfoList.GetDescription("DM1"))
+        Assert.Equal(0, DAInfoList.TransferOut("ZZ", "ZZ", IO.Path.GetTempFileName))
         DA.DeleteDA("DM1")
         Assert.False(DA.Exists("DM1"))
     End Sub

@@ -98,6 +98,10 @@ Public Class ActiveDirectoryLoginTests
         Dim wrong As Exception = Assert.ThrowsAny(Of Exception)(Function() Login("ada1", "wrong"))
         Assert.StartsWith("Error authenticating user.", wrong.Message)
         Assert.Throws(Of SecurityException)(Function() Login("ada2", "adsecret2"))
+        velvatixPrincipal.Logout()
+        ' An empty password never reaches the directory, where it would be an unauthenticated bind.
+        Dim empty As Exception = Assert.Throws(Of Exception)(Function() velvatixPrincipal.LoginLDAP("ada1", "", ActiveDirectoryServer.Domain, _server.Url))
+        Assert.StartsWith("Can not login", empty.Message)
         Assert.Equal(String.Empty, velvatixContext.CurrentUserCode)
         velvatixPrincipal.Logout()
     End Sub

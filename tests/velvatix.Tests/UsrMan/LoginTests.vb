@@ -13,6 +13,9 @@ Public Class LoginTests
         Assert.Equal("USR", velvatixContext.CurrentUserCode)
         Assert.True(Csla.ApplicationContext.User.IsInRole("ADM"))
         Assert.False(Csla.ApplicationContext.User.IsInRole("XYZ"))
+        For attempt As Integer = 1 To 3
+            Assert.True(velvatixPrincipal.Login("USR", "velvatix"))
+        Next
         velvatixPrincipal.Logout()
         Assert.False(Csla.ApplicationContext.User.Identity.IsAuthenticated)
         Assert.Equal(String.Empty, velvatixContext.CurrentUserCode)

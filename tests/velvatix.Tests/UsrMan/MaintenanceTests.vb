@@ -25,6 +25,7 @@ Public Class MaintenanceTests
         Dim file As String = Path.GetTempFileName
         Assert.Equal(2, ODInfoList.TransferOut("MU1", "MU2", file))
         Assert.Contains("mu1@example.org", IO.File.ReadAllText(file))
+        Assert.Equal(0, ODInfoList.TransferOut("ZZ1", "ZZ2", file))
         OD.DeleteOD("MU2")
         Assert.False(OD.Exists("MU2"))
         Assert.True(OD.Exists("MU1"))
@@ -51,6 +52,7 @@ Public Class MaintenanceTests
         OG.GetOG("MG").Cloneog("MG2").Save()
         Assert.Equal("Maintained group", OGInfoList.GetDescription("MG2"))
         Assert.Equal(1, OGInfoList.TransferOut("MG2", "MG2", Path.GetTempFileName))
+        Assert.Equal(0, OGInfoList.TransferOut("ZZ", "ZZ", Path.GetTempFileName))
         OG.DeleteOG("MG2")
         Assert.False(OG.Exists("MG2"))
     End Sub
@@ -60,6 +62,8 @@ Public Class MaintenanceTests
         Dim record As String = "N" & New String(" "c, 958) & "NY" & New String("N"c, 40)
         Dim rights As OP = OP.NewOP("MR", "***")
         rights.OPDATA = record
+        rights.DefaultPermission = "Y"
+        rights.DefaultPermission = Nothing
         rights.DefaultPermission = "N"
         rights.Save()
         Assert.Equal(record, OP.GetOP("MR", "***").OPDATA)
