@@ -151,7 +151,7 @@ Public Module Localization
                 c.Caption = c.Key
             Else
                 FldName = RemovePrefix(c.Key)
-                SearchKey = FldName
+                SearchKey = c.Key
                 ' Priority is the part-qualified vocabulary entry, then the bare key, then
                 ' resources. Vocabulary keys use the full column key and resources the
                 ' stripped one: PartName "Orders" and key "txtAmount" try "Orders.txtAmount",

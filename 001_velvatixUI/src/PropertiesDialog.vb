@@ -32,5 +32,6 @@ Public Class PropertiesDialog
 
         ' Blocks until the user closes the dialog; the grid edits the passed object itself.
         p.ShowDialog()
+        p.Dispose()
     End Sub
 End Class

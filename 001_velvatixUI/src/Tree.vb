@@ -80,12 +80,11 @@ Public Module Tree
         End Try
 
         _TreeNode.Nodes.Add(_tn)
-        ' Every child XmlNode, comments included, becomes a TreeNode. Non-elements have no
-        ' attributes, so their captions are empty.
+        ' Only child elements become TreeNodes; comments and text content are skipped.
         If _XmlNode.HasChildNodes Then
 
             For Each _tmpXmlNode As XmlNode In _XmlNode.ChildNodes
-                AddNode(_tmpXmlNode, _tn)
+                If _tmpXmlNode.NodeType = XmlNodeType.Element Then AddNode(_tmpXmlNode, _tn)
             Next
             ' Unlike the root, a missing expand attribute collapses here. Any value other than
             ' "False" expands.

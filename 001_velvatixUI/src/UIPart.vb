@@ -253,7 +253,7 @@ Public Class UIPart
         End If
     End Sub
 
-    Public Sub SendCmd(ByVal cmdArg As velvatixCmdArgs, Optional ByVal FormClosingHandler As FormClosingEventHandler = Nothing)
+    Public Sub SendCmd(ByVal cmdArg As velvatixCmdArgs, ByVal FormClosingHandler As FormClosingEventHandler)
         If (_host IsNot Nothing) Then _host.LaunchCmd(cmdArg.ShortCut, cmdArg, FormClosingHandler)
     End Sub
 

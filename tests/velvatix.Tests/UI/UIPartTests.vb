@@ -34,6 +34,17 @@ Public Class UIPartTests
     End Sub
 
     <Fact>
+    Public Sub CommandArgsHeldAsAnObjectReachTheHost()
+        Dim host As New RecordingHost
+        Dim part As New UIPart
+        part.WireUpTo(host)
+        Dim args As Object = New velvatix.Helper.velvatixCmdArgs("DOL", "1")
+        part.SendCmd(args)
+        Assert.Equal("DOL", host.Commands.Single)
+        Assert.Same(args, host.Args.Single)
+    End Sub
+
+    <Fact>
     Public Sub ACommandTheUserMayNotRunIsRefusedWithAMessage()
         Assert.True(LoginAs("USR", "velvatix"))
         Dim host As New RecordingHost
