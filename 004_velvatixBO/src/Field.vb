@@ -273,7 +273,7 @@ Public Class Field
             If LookUp.Contains(STR_SP) Then
                 Return CStr(SmartPeriod.StringToPeriod(_filterFrom).DBValue)
             ElseIf LookUp.Contains(STR_SD) Then
-                Return CStr(New SmartDate(_filterFrom).DBValue)
+                Return CStr(Nz(New SmartDate(_filterFrom).DBValue, String.Empty))
             ElseIf LookUp.MatchesRegExp("Date", True) Then
                 Return (New SmartDate(_filterFrom)).ToString("yyyy-MM-dd")
             Else
@@ -288,7 +288,7 @@ Public Class Field
             If LookUp.Contains(STR_SP) Then
                 Return CStr(SmartPeriod.StringToPeriod(_filterTo).DBValue)
             ElseIf LookUp.Contains(STR_SD) Then
-                Return CStr(New SmartDate(_filterTo).DBValue)
+                Return CStr(Nz(New SmartDate(_filterTo).DBValue, String.Empty))
             ElseIf LookUp.MatchesRegExp("Date", True) Then
                 Return (New SmartDate(_filterTo)).ToString("yyyy-MM-dd")
             Else
@@ -406,12 +406,12 @@ Public Class Field
         Return value.Replace("''", "'").Replace("'", "''")
     End Function
 
-    Private Function MyWhereClauseMultiRange() As String
-        If Not _filterFrom.MatchesRegExp("^<<", True) Then
+    Private Function MyWhereClauseMultiRange(ByVal filter As String) As String
+        If Not filter.MatchesRegExp("^<<", True) Then
             Return String.Empty
         End If
 
-        Dim flt As String = Regex.Replace(_filterFrom, "^<<", String.Empty)
+        Dim flt As String = Regex.Replace(filter, "^<<", String.Empty)
 
         'Array breaking down by "," OR "|"
         Dim values() As String = flt.Split(New Char() {","c, "|"c})
@@ -489,8 +489,7 @@ Public Class Field
         'Format multi range
         'All nodes defined in mult range should be unique
         If flt.MatchesRegExp("^<<", True) Then
-            _filterFrom = flt
-            Return MyWhereClauseMultiRange()
+            Return MyWhereClauseMultiRange(flt)
         End If
 
 

@@ -31,17 +31,17 @@ Namespace SQLBuilder
                             join = New AddinJoin
                             join._fromcode = row.@fromcode
                             join._lookup = row.@lookup
-                            ' Rows that fail IsValid are dropped. If Add throws, the catch below
-                            ' logs it and keeps the rows already added.
-                            If join.IsValid AndAlso Not _dic.ContainsKey(join._fromcode) Then _dic.Add(join._lookup, join._fromcode)
+                            ' Rows that fail IsValid, or repeat a lookup already read, are dropped.
+                            If join.IsValid AndAlso Not _dic.ContainsKey(join._lookup) Then _dic.Add(join._lookup, join._fromcode)
                         Next
                     End If
                 Catch ex As Exception
-                    ' Parse errors are logged, not rethrown. Because _dic is already non-null, the
-                    ' partial result stays cached until InvalidateCache runs or the entity
-                    ' changes.
+                    ' Parse errors are logged and rethrown. Nothing stays cached, so no partial
+                    ' result is read or saved over the stored joins.
+                    _dic = Nothing
                     TextLogger.Log("Error when parsing Overriden Joins")
                     TextLogger.Log(ex)
+                    Throw
                 End Try
             End If
             Return _dic

@@ -102,7 +102,7 @@ Namespace SQLBuilder
                     .Expression = StrUtilities.Nz(element.@Expression, String.Empty)
 
                     .OrderBy = CInt(StrUtilities.Nz(element.@OrderBy, CStr(0)))
-                    ._reversedSum = CBool(StrUtilities.Nz(element.@<_reverseSum>, CStr(False)))
+                    ._reversedSum = CBool(StrUtilities.Nz(element.@<_reversedSum>, CStr(False)))
                 End With
                 _result.AddSelectedField(selectedField)
             Next
@@ -183,7 +183,8 @@ Namespace SQLBuilder
                                                          SubFieldLen=<%= f.SubFieldLen %>
                                                          Agregate=<%= f.Agregate %>
                                                          Expression=<%= f.Expression %>
-                                                         OrderBy=<%= f.OrderBy %>/> %>
+                                                         OrderBy=<%= f.OrderBy %>
+                                                         _reversedSum=<%= f._reversedSum %>/> %>
                                       </QD>
 
             Return _result
@@ -399,7 +400,7 @@ Namespace SQLBuilder
 
             If String.IsNullOrEmpty(LedgerCode) Then
 
-                If String.IsNullOrEmpty(_XL_DTB) Then
+                If String.IsNullOrEmpty(_XL_LDG) Then
                     _result = _result.Replace("LLL", velvatixContext.CurrentLDG.Replace("A", "L"))
                 Else
                     _result = _result.Replace("LLL", _XL_LDG.Replace("A", "L"))
@@ -641,7 +642,7 @@ Namespace SQLBuilder
             Dim _result As New List(Of String)
             If String.IsNullOrEmpty(sqlTexxt) Then Return _result
 
-            For Each _mch As Match In Regex.Matches(sqlTexxt, "[@]{1}[A-Za-z0-9,_]+")
+            For Each _mch As Match In Regex.Matches(sqlTexxt, "[@]{1}[A-Za-z0-9_]+")
                 If Not _result.Contains(_mch.Value) Then
                     _result.Add(_mch.Value)
                 End If
@@ -735,7 +736,7 @@ Namespace SQLBuilder
             Dim _sql As String = String.Empty
             _sql = BuildSQL(DBCode, LedgerCode)
 
-            For Each ap As String In DetectAdhocParams()
+            For Each ap As String In DetectAdhocParams().OrderByDescending(Function(p) p.Length)
                 _sql = _sql.Replace(ap, _filters.getFieldByCode(ap, False).FilterFromDBValue)
             Next
 
@@ -783,10 +784,8 @@ Namespace SQLBuilder
         Public Sub SaveLayout(ByRef LayoutStream As IO.Stream)
             If Not Exists(_qdId) Then Exit Sub
             If LayoutStream.Length = 0 Then Exit Sub
-            Dim sr As IO.StreamReader = Nothing
             Dim _sql As String
-            Using sr
-                sr = New IO.StreamReader(LayoutStream)
+            Using sr As New IO.StreamReader(LayoutStream)
                 sr.BaseStream.Position = 0
                 _layout = sr.ReadToEnd()
             End Using

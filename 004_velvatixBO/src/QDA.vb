@@ -270,8 +270,8 @@ Namespace SQLBuilder
 
             ' Plain case-sensitive text replacement of the double-quoted attributes. For example,
             ' table="ORD" becomes table="ORD2", while table="ord" is left unchanged.
-            _o.FieldText = _o.FieldText.Replace(String.Format("table=""{0}""", _schemaId), String.Format("table=""{0}""", ID))
-            _o.FromText = _o.FromText.Replace(String.Format("fromcode=""{0}""", _schemaId), String.Format("fromcode=""{0}""", ID))
+            _o.FieldText = _o.FieldText.Replace(String.Format("table=""{0}""", _schemaId), String.Format("table=""{0}""", s))
+            _o.FromText = _o.FromText.Replace(String.Format("fromcode=""{0}""", _schemaId), String.Format("fromcode=""{0}""", s))
 
             _o.MarkNew()
             ' Rules are rechecked because the id changed.
@@ -301,7 +301,7 @@ Namespace SQLBuilder
                     cm.Parameters.AddWithValue("@SCHEMA_ID", If(criteria._schemaId, String.Empty))
 
                     Using dr As New Csla.Data.SafeDataReader(cm.ExecuteReader())
-                        dr.Read()
+                        If Not dr.Read Then ExceptionThower.BusinessRuleStop("NOSUCHITEM", SatResourceProxy.ResStr("QDA"), criteria._schemaId)
                         ' SafeDataReader turns database nulls into empty strings, so Trim does not
                         ' fail on them.
                         _schemaId = dr.GetString("SCHEMA_ID").Trim()

@@ -54,8 +54,8 @@ Namespace SQLBuilder
             End Get
             Set(ByVal value As String)
                 value = StrUtilities.Nz(value, String.Empty).Trim
-                value = Text.RegularExpressions.Regex.Replace(value, "strin[.]*", String.Empty, Text.RegularExpressions.RegexOptions.IgnoreCase)
-                value = Text.RegularExpressions.Regex.Replace(value, "uni[.]*", "uni", Text.RegularExpressions.RegexOptions.IgnoreCase)
+                value = Text.RegularExpressions.Regex.Replace(value, "strin.*", String.Empty, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                value = Text.RegularExpressions.Regex.Replace(value, "uni.*", "uni", Text.RegularExpressions.RegexOptions.IgnoreCase)
                 ' Case-insensitive, so "N2", "n3" and "N1" all become "N1". The replacements run
                 ' in this order.
                 value = Text.RegularExpressions.Regex.Replace(value, "N[1-3]{1}", "N1", Text.RegularExpressions.RegexOptions.IgnoreCase)

@@ -19,8 +19,8 @@ Namespace SQLBuilder
         Public Const STR_DISTINCTCOUNT As String = "DISTINCT COUNT"
         Public Const STR_DISTINCTAVERAGE As String = "DISTINCT AVG"
 
-        Private Shared _QD As QD
-        Private Shared _formularText As String = String.Empty
+        Private _QD As QD
+        Private _formularText As String = String.Empty
         Private _database As String = String.Empty
         Private _ledger As String = String.Empty
         Private _databaseValue As String = String.Empty
@@ -45,12 +45,12 @@ Namespace SQLBuilder
 
         Public Shared Function GetDatabaseCode(ByVal pFormular As String) As String
             Dim regExpression As String = "(?<=0\,2\,)[^\,]+"
-            Return Regex.Match(_formularText, regExpression).Value.ToString()
+            Return Regex.Match(pFormular, regExpression).Value.ToString()
         End Function
 
         Public Shared Function GetLedgerCode(ByVal pFormular As String) As String
             Dim regExpression As String = "(?<=F\=)[^\,]+(?=\,K\=\/LA\/Ledger)|(?<=F\=)[^\,]+(?=\,K\=\\LA\\Ledger)"
-            Return Regex.Match(_formularText, regExpression).Value.ToString()
+            Return Regex.Match(pFormular, regExpression).Value.ToString()
         End Function
 
 #Region " Parsing formula "
@@ -126,10 +126,10 @@ Namespace SQLBuilder
             End Function
         End Class
 
-        Private Shared Sub Parse()
+        Private Sub Parse()
 
             If _QD IsNot Nothing Then Exit Sub
-            If String.IsNullOrEmpty(_formularText) Then Exit Sub
+            If String.IsNullOrEmpty(_formularText) Then ExceptionThower.BusinessRuleStop("Formula is empty")
 
             TextLogger.Debug("Parsing TT formula: {0}", _formularText)
 
@@ -263,7 +263,7 @@ Namespace SQLBuilder
             Dim myQD As QD = _QD.Clone
             FillParameters(myQD)
             Dim mySQL As String = myQD.BuildSQL(_databaseValue, _ledgerValue)
-            For Each x As String In myQD.DetectAdhocParams
+            For Each x As String In myQD.DetectAdhocParams.OrderByDescending(Function(p) p.Length)
                 mySQL = mySQL.Replace(x, myQD.Filters.getFieldByCode(x, False).FilterFromDBValue)
             Next
             If String.IsNullOrEmpty(mySQL) Then
@@ -279,7 +279,7 @@ Namespace SQLBuilder
             FillParameters(myQD)
             Dim mySQL As String = String.Empty
             mySQL = myQD.BuildSQL(_databaseValue, _ledgerValue)
-            For Each x As String In myQD.DetectAdhocParams
+            For Each x As String In myQD.DetectAdhocParams.OrderByDescending(Function(p) p.Length)
                 mySQL = mySQL.Replace(x, myQD.Filters.getFieldByCode(x, False).FilterFromDBValue)
             Next
             Return SQLCommander.GetScalarDecimal(mySQL, myQD.MyDedicatedConStr)

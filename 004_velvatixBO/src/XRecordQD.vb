@@ -422,6 +422,7 @@ Namespace SQLBuilder
         Const STR_QD As String = "QD"
 
         Private Sub New()
+            If _DTB <> Context.velvatixContext.CurrentBECode Then _list = Nothing
             _DTB = Context.velvatixContext.CurrentBECode
         End Sub
 
@@ -443,9 +444,8 @@ Namespace SQLBuilder
         End Function
 
         Public Shared Function GetQDInfoList() As QDInfoList
-            ' Must run before the New below. The constructor overwrites the shared _DTB with the
-            ' current business unit, so GetQDInfoList_Full could no longer see the switch.
-            ' Clearing _list here forces the reload.
+            ' Clearing _list after a switch of business unit forces the reload. The constructor
+            ' below does the same before it sets the shared _DTB to the current unit.
             If _DTB <> Context.velvatixContext.CurrentBECode Then Call QDInfoList.InvalidateCache()
 
             Dim returnObj As New velvatix.BO.SQLBuilder.QDInfoList

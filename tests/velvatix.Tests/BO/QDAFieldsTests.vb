@@ -19,6 +19,12 @@ Public Class QDAFieldsTests
     End Sub
 
     <Fact>
+    Public Sub AStoredStringTypeComesBackAsTheDefaultType()
+        Dim back As QDAFields = QDAFields.Parse("<VELVATIX_SCHEMA><row table='ORD' node='REF' name='Ref' type='string'/></VELVATIX_SCHEMA>")
+        Assert.Equal("", back(0).LookUp)
+    End Sub
+
+    <Fact>
     Public Sub BrokenXmlGivesTheFieldsReadAndNoError()
         Assert.Empty(QDAFields.Parse("<VELVATIX_SCHEMA><row table='A'"))
         Assert.Empty(QDAFields.Parse(Nothing))
