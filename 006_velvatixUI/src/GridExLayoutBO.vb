@@ -56,7 +56,7 @@ Public Class GridExCol
             Return _agregate.ToString
         End Get
         Set(ByVal Value As String)
-            _agregate = velvatix.Helper.StrUtilities.Nz(Value, 0)
+            _agregate = [Enum].Parse(GetType(Janus.Windows.GridEX.AggregateFunction), velvatix.Helper.StrUtilities.Nz(Value, "0"))
         End Set
     End Property
 

@@ -109,10 +109,10 @@ Public Class QueryRange
     End Property
 
     Private Sub LinkClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Link.LinkClicked
-        If FromTextBox Is Nothing Then
+        If FromTextBox Is Nothing OrElse ToTextBox Is Nothing Then
         Else
-            ' Only the from box decides whether the lookup runs: a read-only or disabled from box
-            ' blocks both the click and F5, whatever the state of the to box.
+            ' Only the from box's state decides whether the lookup runs: a read-only or disabled from
+            ' box blocks both the click and F5, whatever the state of the to box.
             If _fromTextBox.ReadOnly Or Not _fromTextBox.Enabled Then
                 Return
             End If

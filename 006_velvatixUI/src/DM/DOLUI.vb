@@ -190,7 +190,7 @@ Public Class DOLUI
             ' ApplyEdit commits the pending edit before Save; the rebind then shows the saved
             ' state.
             _DOL.ApplyEdit()
-            _DOL.Save()
+            _DOL = _DOL.Save()
             Success = True
             BindBO()
         Catch ex As Exception

@@ -209,7 +209,7 @@ Public Class WFIQUITests
         Assert.True(LoginAs("USR", "velvatix"))
         Dim columns As New List(Of GridExCol) From {
             New GridExCol("WitStatus") With {.Position = 2},
-            New GridExCol("WitId") With {.Position = 0},
+            New GridExCol("WitId") With {.Position = 0, .Agregate = "Count"},
             New GridExCol("WitDesc", "D0") With {.Position = 1}}
         Using stream As New MemoryStream
             Dim formatter As New BinaryFormatter
@@ -220,6 +220,7 @@ Public Class WFIQUITests
         Dim read As GridExCol() = GridInitialLayout.GetGridExColById("TESTGRID")
         Assert.Equal({"WitId", "WitDesc", "WitStatus"}, read.Select(Function(c) c.Name))
         Assert.Equal("D0", read(1).ComboCode)
+        Assert.Equal("Count", read(0).Agregate)
         GridInitialLayout.RemoveId("TESTGRID")
         Assert.False(New ColumnSetRepository().DataExists("TESTGRID"))
         Assert.Null(GridInitialLayout.GetGridExColById("TESTGRID"))
