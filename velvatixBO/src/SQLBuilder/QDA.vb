@@ -433,7 +433,7 @@ Namespace SQLBuilder
         End Function
 
         Public Function myQueryList() As System.Collections.IList Implements Helper.IGenPartObject.myQueryList
-            Return CType(QDAInfoList.GetQDAInfoList, System.Collections.IList)
+            Return QDAInfoList.GetQDAInfoList
         End Function
 
 #End Region

@@ -17,17 +17,17 @@ Namespace SQLBuilder
 
         Protected Overrides Function GetDatabaseCode() As String
             Dim regExpression As String = "(?<=0\,[0-9]\,)[^\,]+"
-            Return Regex.Match(_formularText, regExpression).Value.ToString()
+            Return Regex.Match(_formularText, regExpression).Value
         End Function
 
         Protected Overrides Function GetLedgerCode() As String
             Dim regExpression As String = "(?<=F\=)[^\,]+(?=\,K\=\/LA\/Ldg)" 'ledger
-            Return Regex.Match(_formularText, regExpression).Value.ToString()
+            Return Regex.Match(_formularText, regExpression).Value
         End Function
 
         Protected Overrides Function GetTable() As String
             Dim regExpression As String = "(?<=0\,[1-9]\,[^\,]+\,)[_A-Z0-9]{1,}" 'table
-            Return Regex.Match(_formularText, regExpression).Value.ToString()
+            Return Regex.Match(_formularText, regExpression).Value
         End Function
 
         Protected Overrides Sub FillParameters(ByRef pQD As QD)

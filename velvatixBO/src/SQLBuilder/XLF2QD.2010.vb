@@ -45,12 +45,12 @@ Namespace SQLBuilder
 
         Public Shared Function GetDatabaseCode(ByVal pFormular As String) As String
             Dim regExpression As String = "(?<=0\,2\,)[^\,]+"
-            Return Regex.Match(pFormular, regExpression).Value.ToString()
+            Return Regex.Match(pFormular, regExpression).Value
         End Function
 
         Public Shared Function GetLedgerCode(ByVal pFormular As String) As String
             Dim regExpression As String = "(?<=F\=)[^\,]+(?=\,K\=\/LA\/Ledger)|(?<=F\=)[^\,]+(?=\,K\=\\LA\\Ledger)"
-            Return Regex.Match(pFormular, regExpression).Value.ToString()
+            Return Regex.Match(pFormular, regExpression).Value
         End Function
 
 #Region " Parsing formula "
@@ -134,7 +134,7 @@ Namespace SQLBuilder
             TextLogger.Debug("Parsing TT formula: {0}", _formularText)
 
             Dim regExpression As String = "(?<=0\,2\,[^\,]+\,)[_A-Z0-9]{1,}" 'table
-            Dim myTable As String = Regex.Match(_formularText, regExpression).Value.ToString()
+            Dim myTable As String = Regex.Match(_formularText, regExpression).Value
 
             _QD = QD.NewQD("temporary")
             _QD.Descriptn = SatResourceProxy.ResStr("Adhoc Drilldown Query")
