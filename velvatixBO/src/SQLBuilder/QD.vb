@@ -777,8 +777,7 @@ Namespace SQLBuilder
 
             Dim DecompressedLayout As String = Compressor.Decompress(_layout)
             Dim byteArray() As Byte = System.Text.Encoding.UTF8.GetBytes(DecompressedLayout)
-            Dim stream As New IO.MemoryStream(byteArray)
-            Return stream
+            Return New IO.MemoryStream(byteArray)
         End Function
 
         Public Sub SaveLayout(ByRef LayoutStream As IO.Stream)
@@ -846,9 +845,7 @@ Namespace SQLBuilder
                                "'  AND [DTB] = '",
                                 SqlLiteral(_DTB),
                                "'")).Value
-            Dim _result As String = SQLCommander.GetScalarString(_sql, "")
-
-            Return _result
+            Return SQLCommander.GetScalarString(_sql, "")
         End Function
 
         Private Shared Function SqlLiteral(ByVal value As String) As String

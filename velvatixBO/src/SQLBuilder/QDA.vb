@@ -225,9 +225,7 @@ Namespace SQLBuilder
         ''' Trims the id before creating. A null ID throws here.
         ''' </summary>
         Public Shared Function NewBO(ByVal ID As String) As QDA
-            Dim s As String
-            s = ID.Trim
-            Return NewQDA(s)
+            Return NewQDA(ID.Trim)
         End Function
         ''' <summary>
         ''' Unlike GetBO, the id is not trimmed.
@@ -236,9 +234,7 @@ Namespace SQLBuilder
             Return DataPortal.Fetch(Of QDA)(New Criteria(pSchemaId))
         End Function
         Public Shared Function GetBO(ByVal ID As String) As QDA
-            Dim s As String
-            s = ID.Trim
-            Return GetQDA(s)
+            Return GetQDA(ID.Trim)
         End Function
         Public Shared Sub DeleteQDA(ByVal pSchemaId As String)
             DataPortal.Delete(New Criteria(pSchemaId))

@@ -49,9 +49,8 @@ Namespace SQLBuilder
                     Dim singleRow As New AddinJoin
                     singleRow._fromcode = Row.@fromcode
                     singleRow._lookup = Row.@lookup
-                    Dim candidate As AddinJoin = singleRow
-                    If candidate.IsValid Then
-                        lst.Add(candidate)
+                    If singleRow.IsValid Then
+                        lst.Add(singleRow)
                     End If
                 Next
             Catch ex As Exception
