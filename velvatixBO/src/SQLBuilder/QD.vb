@@ -690,10 +690,10 @@ Namespace SQLBuilder
                              Optional ByVal FValue As String = "",
                              Optional ByVal TValue As String = "")
 
-            Dim __field As New Field(String.Empty, FilterCode, "", filterType, False)
-            __field.FilterFrom = FValue
-            __field.FilterTo = TValue
-            _filters.AddField(__field.CloneFilter)
+            Dim fld As New Field(String.Empty, FilterCode, "", filterType, False)
+            fld.FilterFrom = FValue
+            fld.FilterTo = TValue
+            _filters.AddField(fld.CloneFilter)
         End Sub
 
         Public Sub AddSelectedField(ByVal FCode As String)
@@ -1787,15 +1787,15 @@ Namespace SQLBuilder
                     If String.IsNullOrEmpty(kv.Key) Then
                         Continue For
                     End If
-                    Dim __name As String
+                    Dim fieldCode As String
                     Dim fld As Field = Nothing
-                    __name = String.Format("{0}\{1}", AnalQ0, kv.Key.ToUpper)
-                    If SelectionList.ContainsField(AnalQ0, __name, fld) Then
+                    fieldCode = String.Format("{0}\{1}", AnalQ0, kv.Key.ToUpper)
+                    If SelectionList.ContainsField(AnalQ0, fieldCode, fld) Then
                         fld.FilterFrom = kv.Value
                         AddFilter(fld)
                     Else
-                        __name = String.Format("{0}\{1}", AnalQ0, kv.Key.DBColumnName)
-                        If SelectionList.ContainsField(AnalQ0, __name, fld) Then
+                        fieldCode = String.Format("{0}\{1}", AnalQ0, kv.Key.DBColumnName)
+                        If SelectionList.ContainsField(AnalQ0, fieldCode, fld) Then
                             fld.FilterFrom = kv.Value
                             AddFilter(fld)
                         End If
