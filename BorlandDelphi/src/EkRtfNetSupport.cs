@@ -62,20 +62,17 @@ namespace Borland.Delphi
             /// </summary>
             public virtual object CreateInstance()
             {
-                object dummyResult = new EEndOfFile();
-                return dummyResult;
+                return new EEndOfFile();
             }
 
             public virtual object CreateInstance(string message)
             {
-                object dummyResult = new EEndOfFile(message);
-                return dummyResult;
+                return new EEndOfFile(message);
             }
 
             public virtual object CreateInstance(string message, System.Exception innerException)
             {
-                object dummyResult = new EEndOfFile(message, innerException);
-                return dummyResult;
+                return new EEndOfFile(message, innerException);
             }
         }
     }
@@ -124,20 +121,17 @@ namespace Borland.Delphi
 
             public virtual object CreateInstance()
             {
-                object dummyResult = new EDiskFull();
-                return dummyResult;
+                return new EDiskFull();
             }
 
             public virtual object CreateInstance(string message)
             {
-                object dummyResult = new EDiskFull(message);
-                return dummyResult;
+                return new EDiskFull(message);
             }
 
             public virtual object CreateInstance(string message, System.Exception innerException)
             {
-                object dummyResult = new EDiskFull(message, innerException);
-                return dummyResult;
+                return new EDiskFull(message, innerException);
             }
         }
     }
@@ -186,20 +180,17 @@ namespace Borland.Delphi
 
             public virtual object CreateInstance()
             {
-                object dummyResult = new EInvalidInput();
-                return dummyResult;
+                return new EInvalidInput();
             }
 
             public virtual object CreateInstance(string message)
             {
-                object dummyResult = new EInvalidInput(message);
-                return dummyResult;
+                return new EInvalidInput(message);
             }
 
             public virtual object CreateInstance(string message, System.Exception innerException)
             {
-                object dummyResult = new EInvalidInput(message, innerException);
-                return dummyResult;
+                return new EInvalidInput(message, innerException);
             }
         }
     }
@@ -248,20 +239,17 @@ namespace Borland.Delphi
 
             public virtual object CreateInstance()
             {
-                object dummyResult = new EClassDelegatorError();
-                return dummyResult;
+                return new EClassDelegatorError();
             }
 
             public virtual object CreateInstance(string message)
             {
-                object dummyResult = new EClassDelegatorError(message);
-                return dummyResult;
+                return new EClassDelegatorError(message);
             }
 
             public virtual object CreateInstance(string message, System.Exception innerException)
             {
-                object dummyResult = new EClassDelegatorError(message, innerException);
-                return dummyResult;
+                return new EClassDelegatorError(message, innerException);
             }
         }
     }
@@ -441,8 +429,7 @@ namespace Borland.Delphi
 
             public virtual object CreateInstance()
             {
-                object dummyResult = new FileTextDeviceFactory();
-                return dummyResult;
+                return new FileTextDeviceFactory();
             }
         }
     }
@@ -570,20 +557,17 @@ namespace EkRtfCons
 
             public virtual object CreateInstance()
             {
-                object dummyResult = new EBadRtfFormat();
-                return dummyResult;
+                return new EBadRtfFormat();
             }
 
             public virtual object CreateInstance(string message)
             {
-                object dummyResult = new EBadRtfFormat(message);
-                return dummyResult;
+                return new EBadRtfFormat(message);
             }
 
             public virtual object CreateInstance(string message, System.Exception innerException)
             {
-                object dummyResult = new EBadRtfFormat(message, innerException);
-                return dummyResult;
+                return new EBadRtfFormat(message, innerException);
             }
         }
     }
@@ -632,20 +616,17 @@ namespace EkRtfCons
 
             public virtual object CreateInstance()
             {
-                object dummyResult = new EIOError();
-                return dummyResult;
+                return new EIOError();
             }
 
             public virtual object CreateInstance(string message)
             {
-                object dummyResult = new EIOError(message);
-                return dummyResult;
+                return new EIOError(message);
             }
 
             public virtual object CreateInstance(string message, System.Exception innerException)
             {
-                object dummyResult = new EIOError(message, innerException);
-                return dummyResult;
+                return new EIOError(message, innerException);
             }
         }
     }
@@ -694,20 +675,17 @@ namespace EkRtfCons
 
             public virtual object CreateInstance()
             {
-                object dummyResult = new EIllegalScanUse();
-                return dummyResult;
+                return new EIllegalScanUse();
             }
 
             public virtual object CreateInstance(string message)
             {
-                object dummyResult = new EIllegalScanUse(message);
-                return dummyResult;
+                return new EIllegalScanUse(message);
             }
 
             public virtual object CreateInstance(string message, System.Exception innerException)
             {
-                object dummyResult = new EIllegalScanUse(message, innerException);
-                return dummyResult;
+                return new EIllegalScanUse(message, innerException);
             }
         }
     }
@@ -752,20 +730,17 @@ namespace EkRtfCons
 
             public virtual object CreateInstance()
             {
-                object dummyResult = new EIllegalFunctionUse();
-                return dummyResult;
+                return new EIllegalFunctionUse();
             }
 
             public virtual object CreateInstance(string message)
             {
-                object dummyResult = new EIllegalFunctionUse(message);
-                return dummyResult;
+                return new EIllegalFunctionUse(message);
             }
 
             public virtual object CreateInstance(string message, System.Exception innerException)
             {
-                object dummyResult = new EIllegalFunctionUse(message, innerException);
-                return dummyResult;
+                return new EIllegalFunctionUse(message, innerException);
             }
         }
     }
@@ -810,20 +785,17 @@ namespace EkRtfCons
 
             public virtual object CreateInstance()
             {
-                object dummyResult = new EIllegalIFUse();
-                return dummyResult;
+                return new EIllegalIFUse();
             }
 
             public virtual object CreateInstance(string message)
             {
-                object dummyResult = new EIllegalIFUse(message);
-                return dummyResult;
+                return new EIllegalIFUse(message);
             }
 
             public virtual object CreateInstance(string message, System.Exception innerException)
             {
-                object dummyResult = new EIllegalIFUse(message, innerException);
-                return dummyResult;
+                return new EIllegalIFUse(message, innerException);
             }
         }
     }
