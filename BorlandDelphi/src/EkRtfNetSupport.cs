@@ -313,15 +313,15 @@ namespace Borland.Delphi
             System.Int32 result;
             // The underlying stream is closed directly instead of the reader, so nothing buffered
             // in the reader is consumed here.
-            if ((object)t.Reader != null)
+            if (t.Reader != null)
             {
-                ((System.IO.StreamReader)(object)t.Reader).BaseStream.Close();
+                ((System.IO.StreamReader)t.Reader).BaseStream.Close();
             }
             // Only the base stream of the writer is closed; text still held in the writer's own
             // buffer is written only if it was flushed before this call.
-            if ((object)t.Writer != null)
+            if (t.Writer != null)
             {
-                ((System.IO.StreamWriter)(object)t.Writer).BaseStream.Close();
+                ((System.IO.StreamWriter)t.Writer).BaseStream.Close();
             }
             // Both stream references are cleared whatever was open, so a later Open sees no stale
             // reader or writer.
