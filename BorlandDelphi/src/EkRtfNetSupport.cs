@@ -310,7 +310,6 @@ namespace Borland.Delphi
         /// </summary>
         public int Close(Borland.Delphi.Text t)
         {
-            System.Int32 result;
             // The underlying stream is closed directly instead of the reader, so nothing buffered
             // in the reader is consumed here.
             if (t.Reader != null)
@@ -330,8 +329,7 @@ namespace Borland.Delphi
             // 55216 is the state this method leaves behind, and it is not one of the three states
             // Open accepts.
             t.Mode = 55216;
-            result = 0;
-            return result;
+            return 0;
         }
 
         public void Free()
