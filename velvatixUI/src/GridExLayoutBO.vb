@@ -200,13 +200,10 @@ Public Class GridInitialLayout
             Return _dic(Id)
         End If
 
-        Dim BrokerExists As Boolean
         Dim Broker As New BO.ColumnSetRepository
         ' A missing layout returns Nothing without fetching. Misses are not cached, so each
         ' call for an unknown Id asks again.
-        BrokerExists = CType(Broker, BO.RFMSCRepository).DataExists(Id)
-
-        If BrokerExists Then
+        If Broker.DataExists(Id) Then
             Try
                 Dim cols As List(Of GridExCol)
                 Dim XML As String
