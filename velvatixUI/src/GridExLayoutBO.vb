@@ -162,7 +162,7 @@ Public Class GridExCol
         _name = name
         _comboCode = comboCode
         _formatString = FormatStr
-        _agregate = 0
+        _agregate = Janus.Windows.GridEX.AggregateFunction.None
         _editable = Editable
     End Sub
 
@@ -170,7 +170,7 @@ Public Class GridExCol
         _name = name
         _comboCode = comboCode
         _formatString = String.Empty
-        _agregate = 0
+        _agregate = Janus.Windows.GridEX.AggregateFunction.None
         _editable = Editable
     End Sub
 
@@ -178,7 +178,7 @@ Public Class GridExCol
         _name = name
         _comboCode = String.Empty
         _formatString = String.Empty
-        _agregate = 0
+        _agregate = Janus.Windows.GridEX.AggregateFunction.None
         _editable = Editable
     End Sub
 End Class
