@@ -44,23 +44,23 @@ Public Class DOLUI
         End Get
     End Property
     Private Sub CommitCommand() Handles MyBase.onCommandCommit
-        Dim CmdCreated As Boolean
-        Dim UIConfirm As Boolean
+        Dim Saved As Boolean
+        Dim ListChanged As Boolean
         'Get the command from wp.tag
         Dim StackedCmd As Object = WP.Tag
         ' In the accept state the pending edit is saved and the stacked command completed only if
         ' the save worked. Otherwise the stacked command runs, and the link list cache is dropped
         ' after any change so lists re-read it.
         If _state = State.DataAccept Then
-            CmdCreated = SaveDOL()
-            If CmdCreated Then Me.Complete(StackedCmd)
+            Saved = SaveDOL()
+            If Saved Then Me.Complete(StackedCmd)
         Else
             Execute(StackedCmd)
             Select Case StackedCmd
                 Case "Create", "Delete", "Copy", "Amend"
-                    UIConfirm = True
+                    ListChanged = True
             End Select
-            If UIConfirm Then DOLInfoList.InvalidateCache()
+            If ListChanged Then DOLInfoList.InvalidateCache()
         End If
 
     End Sub
