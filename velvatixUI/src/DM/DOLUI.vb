@@ -138,8 +138,7 @@ Public Class DOLUI
     ''' <remarks></remarks>
     Protected Overrides Sub Copy()
         Try
-            Dim dolNew As DOL = _DOL.CloneDOL
-            _DOL = dolNew
+            _DOL = _DOL.CloneDOL
             BindBO()
             UIAmend()
         Catch ex As Exception
@@ -175,7 +174,7 @@ Public Class DOLUI
     Protected Overrides Function DeleteBO() As Boolean
         Dim Success As Boolean = False
         Try
-            DOL.DeleteDOL(Trim(IdTextBox.Text.Trim))
+            DOL.DeleteDOL(IdTextBox.Text.Trim)
             Success = True
         Catch ex As Exception
             SendMsg(ex.Message)
