@@ -226,10 +226,10 @@ Public Class DOLUI
     ''' </summary>
     Protected Overrides Function GetMyReportDataset() As System.Collections.Generic.List(Of System.Data.DataTable)
         DOLInfoList.InvalidateCache()
-        Dim pco As List(Of DOLInfo) = DOLInfoList.GetDOLInfoList.ToList
-        Dim mytable = New BO.ObjectShredder(Of DOLInfo)
+        Dim dolInfos As List(Of DOLInfo) = DOLInfoList.GetDOLInfoList.ToList
+        Dim shredder = New BO.ObjectShredder(Of DOLInfo)
         Dim mydatatables As New List(Of DataTable)
-        mydatatables.Add(mytable.Shred(pco, Nothing, LoadOption.OverwriteChanges))
+        mydatatables.Add(shredder.Shred(dolInfos, Nothing, LoadOption.OverwriteChanges))
         Return mydatatables
     End Function
     Protected Overrides Sub TransferIn()
