@@ -3,12 +3,11 @@ Imports velvatix.Helper
 Namespace PS
 Public Class TranslationDialog
 
-    Private Sub GetUserInput_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub TranslationDialog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The designer also loads this form; skip runtime resources and localization there.
         If Me.DesignMode Then Return
         Me.Icon = SatResourceProxy.ResIco("icoQuestion")
-        Dim wfrm As Control = Me
-        Localization.Localize(wfrm)
+        Localization.Localize(Me)
         ' Start with the cursor in the original text box.
         Me.OrgTextBox.Select()
     End Sub
