@@ -81,7 +81,7 @@ Namespace WF
                         ' With no selected row, GetCurrentWFI calls BusinessRuleStop. Any
                         ' exception here is passed to SendMsg.
                         Dim itm As WFIInfo = Me.GetCurrentWFI()
-                        Dim res = itm.Construct()
+                        itm.Construct()
                     Case Else
                         MyBase.RouteCommand(cmd)
                 End Select
