@@ -121,7 +121,7 @@ Public Class QueryRange
         End If
     End Sub
 
-    Private Sub _linkTextBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles _fromTextBox.KeyDown, _toTextBox.KeyDown
+    Private Sub _rangeTextBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles _fromTextBox.KeyDown, _toTextBox.KeyDown
         If e.KeyCode = Keys.F5 Then
             ' F5 in either box takes the same path as a click, so the same read-only and enabled
             ' checks apply. The event args are Nothing here.
@@ -129,14 +129,14 @@ Public Class QueryRange
         End If
     End Sub
 
-    Private Sub _linkTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _fromTextBox.TextChanged
+    Private Sub _fromTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _fromTextBox.TextChanged
 
         ' Only text changes in the from box clear the extra text; edits in the to box leave it as
         ' it is.
         Link.Values.ExtraText = String.Empty
     End Sub
 
-    Private Sub _linkTextBox_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _fromTextBox.VisibleChanged
+    Private Sub _fromTextBox_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _fromTextBox.VisibleChanged
         ' Visibility follows the from box alone. The separately assigned link label, if any, is
         ' kept in step with it.
         Me.Visible = _fromTextBox.Visible
