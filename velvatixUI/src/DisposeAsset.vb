@@ -25,7 +25,7 @@ Public Class DisposeAsset
     ''' <summary>
     ''' KeyPreview is on, so these keys reach the form before the focused control.
     ''' </summary>
-    Private Sub GenerateJrnal_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub DisposeAsset_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Keys.F7
                 Me.ValidateChildren()
@@ -51,7 +51,7 @@ Public Class DisposeAsset
         TreferenceKryptonTextBox.Focus()
     End Sub
 
-    Private Sub btnReturnToAllocation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRun.Click
+    Private Sub btnRun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRun.Click
         RouteCommand("Run")
     End Sub
 
