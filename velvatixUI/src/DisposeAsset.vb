@@ -45,8 +45,7 @@ Public Class DisposeAsset
         DIBindingSource.DataSource = _disposalProfile
 
         Localization.Localize(KryptonPanel)
-        Dim krconTBs = KryptonPanel.MyKryptonTextBoxes
-        krconTBs.SetCustomizedTextBoxes("JEUI")
+        KryptonPanel.MyKryptonTextBoxes.SetCustomizedTextBoxes("JEUI")
         KryptonPanel.ToEditMode()
         TreferenceKryptonTextBox.Focus()
     End Sub
