@@ -162,7 +162,7 @@ Public Class GridExCol
         _name = name
         _comboCode = comboCode
         _formatString = FormatStr
-        _agregate = 0
+        _agregate = Janus.Windows.GridEX.AggregateFunction.None
         _editable = Editable
     End Sub
 
@@ -170,7 +170,7 @@ Public Class GridExCol
         _name = name
         _comboCode = comboCode
         _formatString = String.Empty
-        _agregate = 0
+        _agregate = Janus.Windows.GridEX.AggregateFunction.None
         _editable = Editable
     End Sub
 
@@ -178,7 +178,7 @@ Public Class GridExCol
         _name = name
         _comboCode = String.Empty
         _formatString = String.Empty
-        _agregate = 0
+        _agregate = Janus.Windows.GridEX.AggregateFunction.None
         _editable = Editable
     End Sub
 End Class
@@ -200,13 +200,10 @@ Public Class GridInitialLayout
             Return _dic(Id)
         End If
 
-        Dim BrokerExists As Boolean
         Dim Broker As New BO.ColumnSetRepository
         ' A missing layout returns Nothing without fetching. Misses are not cached, so each
         ' call for an unknown Id asks again.
-        BrokerExists = CType(Broker, BO.RFMSCRepository).DataExists(Id)
-
-        If BrokerExists Then
+        If Broker.DataExists(Id) Then
             Try
                 Dim cols As List(Of GridExCol)
                 Dim XML As String

@@ -44,23 +44,23 @@ Public Class DOLUI
         End Get
     End Property
     Private Sub CommitCommand() Handles MyBase.onCommandCommit
-        Dim CmdCreated As Boolean
-        Dim UIConfirm As Boolean
+        Dim Saved As Boolean
+        Dim ListChanged As Boolean
         'Get the command from wp.tag
         Dim StackedCmd As Object = WP.Tag
         ' In the accept state the pending edit is saved and the stacked command completed only if
         ' the save worked. Otherwise the stacked command runs, and the link list cache is dropped
         ' after any change so lists re-read it.
         If _state = State.DataAccept Then
-            CmdCreated = SaveDOL()
-            If CmdCreated Then Me.Complete(StackedCmd)
+            Saved = SaveDOL()
+            If Saved Then Me.Complete(StackedCmd)
         Else
             Execute(StackedCmd)
             Select Case StackedCmd
                 Case "Create", "Delete", "Copy", "Amend"
-                    UIConfirm = True
+                    ListChanged = True
             End Select
-            If UIConfirm Then DOLInfoList.InvalidateCache()
+            If ListChanged Then DOLInfoList.InvalidateCache()
         End If
 
     End Sub
@@ -138,8 +138,7 @@ Public Class DOLUI
     ''' <remarks></remarks>
     Protected Overrides Sub Copy()
         Try
-            Dim dolNew As DOL = _DOL.CloneDOL
-            _DOL = dolNew
+            _DOL = _DOL.CloneDOL
             BindBO()
             UIAmend()
         Catch ex As Exception
@@ -175,7 +174,7 @@ Public Class DOLUI
     Protected Overrides Function DeleteBO() As Boolean
         Dim Success As Boolean = False
         Try
-            DOL.DeleteDOL(Trim(IdTextBox.Text.Trim))
+            DOL.DeleteDOL(IdTextBox.Text.Trim)
             Success = True
         Catch ex As Exception
             SendMsg(ex.Message)
@@ -227,10 +226,10 @@ Public Class DOLUI
     ''' </summary>
     Protected Overrides Function GetMyReportDataset() As System.Collections.Generic.List(Of System.Data.DataTable)
         DOLInfoList.InvalidateCache()
-        Dim pco As List(Of DOLInfo) = DOLInfoList.GetDOLInfoList.ToList
-        Dim mytable = New BO.ObjectShredder(Of DOLInfo)
+        Dim dolInfos As List(Of DOLInfo) = DOLInfoList.GetDOLInfoList.ToList
+        Dim shredder = New BO.ObjectShredder(Of DOLInfo)
         Dim mydatatables As New List(Of DataTable)
-        mydatatables.Add(mytable.Shred(pco, Nothing, LoadOption.OverwriteChanges))
+        mydatatables.Add(shredder.Shred(dolInfos, Nothing, LoadOption.OverwriteChanges))
         Return mydatatables
     End Function
     Protected Overrides Sub TransferIn()
