@@ -29,7 +29,7 @@ Public Class DAG
     Dim ret As DAG = CType(ApplicationContext.ClientContext("_DAG_"), DAG)
     ' Rebuilds when nothing is cached, or when the context's DTB differs from the shared _DTB seen
     ' last.
-    If Ret Is Nothing OrElse _DTB <> ApplicationContext.ClientContext("DTB") Then
+    If ret Is Nothing OrElse _DTB <> ApplicationContext.ClientContext("DTB") Then
       _DTB = CStr(ApplicationContext.ClientContext("DTB"))
       ret = DataPortal.Fetch(Of DAG)(New Criteria(GetType(DAG)))
       ApplicationContext.ClientContext("_DAG_") = ret
@@ -39,13 +39,13 @@ Public Class DAG
 
   End Function
   Public Shared Function GetMyDAGAsParameters() As String
-    Dim Dags As DAG = GetDAG()
-    Dim g = (From itm In Dags Where (itm.Value) Select CType(itm.Key, String)).ToList
+    Dim dags As DAG = GetDAG()
+    Dim allowed = (From itm In dags Where (itm.Value) Select itm.Key).ToList
     ' "!" always ends the list. Allowed groups A and B give "<<A|B|!", and no allowed groups give
     ' "<<!".
-    g.Add("!")
+    allowed.Add("!")
 
-    Return "<<" + String.Join("|", g.ToArray)
+    Return "<<" + String.Join("|", allowed.ToArray)
   End Function
   Public Shared Function CanAccess(ByVal DAGId As String) As Boolean
     If String.IsNullOrEmpty(DAGId) OrElse String.IsNullOrEmpty(DAGId.Trim) Then Return True
@@ -75,29 +75,29 @@ Public Class DAG
       IsReadOnly = False
 
       ''EXCLUDED
-      Dim _E = From Tdagg As velvatix.UsrMan.DAG.DAGItem In _dagList _
-         Where Tdagg._ei = "E" _
-         Group By Tdagg._dagId Into gr = Group
+      Dim excluded = From row As velvatix.UsrMan.DAG.DAGItem In _dagList _
+         Where row._ei = "E" _
+         Group By row._dagId Into gr = Group
 
       ' A group with E rows is allowed unless this role is one of the listed roles.
-      For Each _o In _E
-        Dim FOUND As Boolean = False
-        For Each _d In _o.gr
-          If _d._roleId = _myGroup Then
-            FOUND = True : Exit For
+      For Each grp In excluded
+        Dim found As Boolean = False
+        For Each entry In grp.gr
+          If entry._roleId = _myGroup Then
+            found = True : Exit For
           End If
         Next
-        Me.Add(New NameValuePair(_o._dagId, Not FOUND))
+        Me.Add(New NameValuePair(grp._dagId, Not found))
       Next
 
       ''INCLUDED
-      Dim _I = From Tdagg As velvatix.UsrMan.DAG.DAGItem In _dagList _
-  Where Tdagg._roleId.Equals(_myGroup) AndAlso Tdagg._ei = "I"
+      Dim included = From row As velvatix.UsrMan.DAG.DAGItem In _dagList _
+  Where row._roleId.Equals(_myGroup) AndAlso row._ei = "I"
       ' Include rows allow only the listed roles. Ids already added are skipped, which avoids
       ' duplicate keys.
-      For Each _o In _I
-        If Not ContainsKey(_o._dagId) Then
-          Add(New NameValuePair(_o._dagId, True))
+      For Each entry In included
+        If Not ContainsKey(entry._dagId) Then
+          Add(New NameValuePair(entry._dagId, True))
         End If
       Next
 
