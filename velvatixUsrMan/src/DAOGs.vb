@@ -33,15 +33,15 @@ Public Class DAOGs
     RaiseListChangedEvents = False
     ' Deletes run before inserts, so a role that is removed and re-added is stored again. Clearing
     ' the list stops repeat deletes.
-    For Each dell As DAOG In DeletedList
-      dell.DeleteSelf(cn)
+    For Each deleted As DAOG In DeletedList
+      deleted.DeleteSelf(cn)
     Next
     DeletedList.Clear()
-    For Each connect As DAOG In Me
-      If connect.IsNew Then
-        connect.Insert(cn, parent)
+    For Each role As DAOG In Me
+      If role.IsNew Then
+        role.Insert(cn, parent)
       Else
-        connect.Update(cn, parent)
+        role.Update(cn, parent)
       End If
     Next
     RaiseListChangedEvents = True

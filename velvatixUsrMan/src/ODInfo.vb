@@ -126,8 +126,8 @@ Imports Velvatix.Helper
   End Function
 
   Public Overloads Function CompareTo(ByVal ID As Object) As Integer Implements System.IComparable.CompareTo
-   Dim To1 = ID.ToString.Trim
-   Return _userId.Trim.CompareTo(To1)
+   Dim otherId = ID.ToString.Trim
+   Return _userId.Trim.CompareTo(otherId)
   End Function
 
 #End Region

@@ -277,7 +277,7 @@ Public Class OG
     End Function
 
     'now to create clone
-    Public Function Cloneog(ByVal CloningCode As String) As OG
+    Public Function CloneOG(ByVal CloningCode As String) As OG
         ' Copies this group under CloningCode. _data is copied too, so the new record is built
         ' on the source record's stored text.
         Dim clonedOG As OG = MyBase.Clone
@@ -466,7 +466,7 @@ Public Class OG
 
 #Region "For IGenPartObject"
     Public Function CloneBO(ByVal newId As String) As Object Implements velvatix.Helper.IGenPartObject.CloneBO
-        Return Cloneog(newId)
+        Return CloneOG(newId)
     End Function
 
     Public Function getBO1(ByVal id As String) As Object Implements velvatix.Helper.IGenPartObject.GetBO

@@ -64,11 +64,11 @@ Public Class OPDictionary
     ''' Makes one isPermited call per entry, so the result reflects the current user.
     ''' </summary>
     Public Shared Function PermissionInfoList() As List(Of PermissionInfo)
-        Dim deLs As New List(Of PermissionInfo)
-        For Each ls As NameValuePair In GetList()
-            deLs.Add(New PermissionInfo() With {._code = ls.Key, ._lookUp = CStr(ls.Value), ._description = CStr(Permission.isPermited(ls.Key))})
+        Dim infos As New List(Of PermissionInfo)
+        For Each pair As NameValuePair In GetList()
+            infos.Add(New PermissionInfo() With {._code = pair.Key, ._lookUp = CStr(pair.Value), ._description = CStr(Permission.isPermited(pair.Key))})
         Next
-        Return deLs
+        Return infos
     End Function
 #End Region
 

@@ -20,12 +20,12 @@ Public Class OPInfoList
     Public Shared Function TransferOut(ByVal Code_From As String, ByVal Code_To As String, ByVal FileName As String) As Integer
 
         Dim tb As New DataTable(GetType(OP).ToString)
-        Dim da As New ObjectAdapter
+        Dim adp As New ObjectAdapter
         For Each info As OPInfo In GetOPInfoList()
             ' Both bounds are inclusive and compared as strings, so "10" falls between "1" and
             ' "2".
             If info.RoleId >= Code_From And info.RoleId <= Code_To Then
-                da.Fill(tb, OP.GetBO(info.ToString))
+                adp.Fill(tb, OP.GetBO(info.ToString))
             End If
         Next
         Try

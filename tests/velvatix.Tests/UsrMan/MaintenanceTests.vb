@@ -49,7 +49,7 @@ Public Class MaintenanceTests
         group.PassLen = 7
         group.Save()
         Assert.Equal(7, OG.MinPassLen("MG"))
-        OG.GetOG("MG").Cloneog("MG2").Save()
+        OG.GetOG("MG").CloneOG("MG2").Save()
         Assert.Equal("Maintained group", OGInfoList.GetDescription("MG2"))
         Assert.Equal(1, OGInfoList.TransferOut("MG2", "MG2", Path.GetTempFileName))
         Assert.Equal(0, OGInfoList.TransferOut("ZZ", "ZZ", Path.GetTempFileName))
