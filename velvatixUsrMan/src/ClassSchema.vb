@@ -65,7 +65,7 @@ Friend Class ClassSchema(Of T)
         Dim [len] As Integer = FieldLen(fieldId)
         ' Writes into the field's slot with a space as the fill character. _data is changed in
         ' place through ByRef.
-        StrUtilities.Fill(_data, FieldStart(fieldId), FieldLen(fieldId), subdata, " "c)
+        StrUtilities.Fill(_data, start, [len], subdata, " "c)
 
     End Sub
 

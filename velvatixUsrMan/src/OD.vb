@@ -554,8 +554,7 @@ Imports Velvatix.Helper.Context
 
 
   Public Shared Function Exists(ByVal userId As String) As Boolean
-   Dim tmp As ODInfo = Nothing
-   Return ODInfoList.ContainsCode(userId, tmp)
+   Return ODInfoList.ContainsCode(userId)
   End Function
 
   Public Function CloneBO(ByVal newId As String) As Object Implements Velvatix.Helper.IBO.CloneBO

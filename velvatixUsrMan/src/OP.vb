@@ -470,12 +470,8 @@ Public ReadOnly Property Dtb() As String
     End Function
 
     Public Shared Function Exists(ByVal ID As String) As Boolean
-        Dim aa As String = ID
-        Dim bb As OPInfo = Nothing
-
-
         ' Exists answers from the cached info list, not the database.
-        Return OPInfoList.ContainsCode(aa, bb)
+        Return OPInfoList.ContainsCode(ID)
     End Function
 #End Region
 #End Region
@@ -909,21 +905,21 @@ Public ReadOnly Property RoleId() As String
         Return (_roleId & ":" & _dtb)
     End Function
     Public Function CompareTo(ID As Object) As Integer Implements IComparable.CompareTo
-        Dim theirDtb As String = ID.ToString
+        Dim theirId As String = ID.ToString
 
-        ' theirDtb is  code, but for OP code consists of two part combined . 
-        Dim theirCodeA As String = Regex.Match(theirDtb, "(?<=[\:])[A-Z,a-z,0-9,\&,\-,\/,_,\.,\*,\s]*|^[A-Z,a-z,0-9,\&,\-,\/,_,\.,\*,\s]*").ToString
-        Dim theirCodeB As String = Regex.Match(theirDtb, "(?<=[\:])[A-Z,a-z,0-9,\&,\-,\/,_,\.,\*,\s]*|^[A-Z,a-z,0-9,\&,\-,\/,_,\.,\*,\s]*").NextMatch.ToString
+        ' theirId is  code, but for OP code consists of two part combined . 
+        Dim theirRoleId As String = Regex.Match(theirId, "(?<=[\:])[A-Z,a-z,0-9,\&,\-,\/,_,\.,\*,\s]*|^[A-Z,a-z,0-9,\&,\-,\/,_,\.,\*,\s]*").ToString
+        Dim theirDtb As String = Regex.Match(theirId, "(?<=[\:])[A-Z,a-z,0-9,\&,\-,\/,_,\.,\*,\s]*|^[A-Z,a-z,0-9,\&,\-,\/,_,\.,\*,\s]*").NextMatch.ToString
 
         ' First compares role with own code
-        If _roleId < theirCodeA Then
+        If _roleId < theirRoleId Then
             Return -1
-        ElseIf _roleId > theirCodeA Then
+        ElseIf _roleId > theirRoleId Then
             Return 1
             ' second level is within the same role
-        ElseIf _dtb < theirCodeB Then
+        ElseIf _dtb < theirDtb Then
             Return -1
-        ElseIf _dtb > theirCodeB Then
+        ElseIf _dtb > theirDtb Then
             Return 1
         Else
             Return 0

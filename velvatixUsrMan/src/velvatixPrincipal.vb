@@ -142,7 +142,7 @@ Public Class velvatixPrincipal
     ''' CType throws when the identity is not a velvatixIdentity.
     ''' </summary>
     Public Overrides Function IsInRole(ByVal role As String) As Boolean
-        Dim ident As velvatixIdentity = CType(CObj(Identity), velvatixIdentity)
+        Dim ident As velvatixIdentity = CType(Identity, velvatixIdentity)
         Return ident.IsInRole(role)
     End Function
 
