@@ -71,12 +71,12 @@ Public Class Permission
         Dim list As Permission = ApplicationContext.ClientContext.Item("_Permission_")
         If (list Is Nothing) OrElse _DTB <> ApplicationContext.ClientContext.Item("DTB") Then
             _DTB = CStr(ApplicationContext.ClientContext.Item("DTB"))
-            Dim LeadOD As OD
-            LeadOD = OD.GetOD(Context.velvatixContext.CurrentUserCode())
-            Dim OG As String = LeadOD.RoleId
+            Dim currentUser As OD
+            currentUser = OD.GetOD(Context.velvatixContext.CurrentUserCode())
+            Dim roleId As String = currentUser.RoleId
             Dim crit As New FilterCriteria
             crit._DTB = _DTB
-            crit._OG = OG
+            crit._OG = roleId
             list = DataPortal.Fetch(Of Permission)(crit)
             ApplicationContext.ClientContext.Item("_Permission_") = list
         End If

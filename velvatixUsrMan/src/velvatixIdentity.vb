@@ -88,7 +88,7 @@ Friend Class velvatixIdentity
             Return velvatixId
         End If
 
-        Dim ldap As String
+        Dim mappedUserId As String
         Dim Searchresult As System.DirectoryServices.SearchResult = Nothing
         If AuthenticateUserOpenLDAP(Path, username, password, Searchresult) Then
             Dim velvatixId As New velvatixIdentity
@@ -97,8 +97,8 @@ Friend Class velvatixIdentity
                 If .Contains("PhoebusID") Then
                     velvatixId._userID = Nz(CStr(Searchresult.GetDirectoryEntry.Properties("PhoebusID").Value), "WEB")
                 Else
-                    ldap = UserMapping.GetUserId(velvatixId._Name)
-                    velvatixId._userID = Nz(ldap, "WEB")
+                    mappedUserId = UserMapping.GetUserId(velvatixId._Name)
+                    velvatixId._userID = Nz(mappedUserId, "WEB")
                 End If
                 If Not MappedUserCheck.Exists(velvatixId._userID) Then
                     ExceptionThower.SecurityStop("Cannot find a Phoebus user, associated with the login '{0}'. Please contact Phoebus Admin", username)
@@ -119,15 +119,15 @@ Friend Class velvatixIdentity
         End If
     End Function
 
-    Public Shared Function AuthenticateUserOpenLDAP(ByVal path As String, ByVal user As [String], ByVal pass As [String], ByRef pDirectoryEntry As System.DirectoryServices.SearchResult) As Boolean
-        pDirectoryEntry = Nothing
+    Public Shared Function AuthenticateUserOpenLDAP(ByVal path As String, ByVal user As [String], ByVal pass As [String], ByRef pSearchResult As System.DirectoryServices.SearchResult) As Boolean
+        pSearchResult = Nothing
         If String.IsNullOrEmpty(pass) Then Return False
         Dim directoryEntry As New System.DirectoryServices.DirectoryEntry(path, user, pass, System.DirectoryServices.AuthenticationTypes.ServerBind)
         Dim ds As New System.DirectoryServices.DirectorySearcher(directoryEntry)
-        Dim _serachresult As System.DirectoryServices.SearchResult
-        _serachresult = ds.FindOne()
-        pDirectoryEntry = _serachresult
-        Return _serachresult IsNot Nothing
+        Dim searchResult As System.DirectoryServices.SearchResult
+        searchResult = ds.FindOne()
+        pSearchResult = searchResult
+        Return searchResult IsNot Nothing
     End Function
 
 
@@ -141,7 +141,7 @@ Friend Class velvatixIdentity
         End If
         Dim domainPath As String = domain & "\" & username
         Dim dirEntry As System.DirectoryServices.DirectoryEntry = New System.DirectoryServices.DirectoryEntry(_path, domainPath, password)
-        Dim userName2 As String
+        Dim mappedUserId As String
         Dim Searchresult As System.DirectoryServices.SearchResult = Nothing
         If AuthenticateUserAD(domain, username, password, _path, Searchresult) Then
             Dim velvatixId As New velvatixIdentity
@@ -150,8 +150,8 @@ Friend Class velvatixIdentity
                 If .Contains("PhoebusID") Then
                     velvatixId._userID = Nz(CStr(Searchresult.GetDirectoryEntry.Properties("PhoebusID").Value), "WEB")
                 Else
-                    userName2 = UserMapping.GetUserId(velvatixId._Name)
-                    velvatixId._userID = Nz(userName2, "WEB")
+                    mappedUserId = UserMapping.GetUserId(velvatixId._Name)
+                    velvatixId._userID = Nz(mappedUserId, "WEB")
                 End If
                 If Not MappedUserCheck.Exists(velvatixId._userID) Then ExceptionThower.SecurityStop("Cannot find a Phoebus user, associated with the login '{0}'. Please contact Phoebus Admin", username)
                 If .Contains("UserName") Then
@@ -172,11 +172,10 @@ Friend Class velvatixIdentity
     End Function
 
 
-    Public Shared Function AuthenticateUserAD(ByVal domain As String, ByVal username As String, ByVal pass As String, ByVal _path As String, ByRef pDirectoryEntry As System.DirectoryServices.SearchResult) As Boolean
+    Public Shared Function AuthenticateUserAD(ByVal domain As String, ByVal username As String, ByVal pass As String, ByVal _path As String, ByRef pSearchResult As System.DirectoryServices.SearchResult) As Boolean
         If String.IsNullOrEmpty(pass) Then Return False
         Dim domainPath As String = domain & "\" & username
         Dim dirEntry As System.DirectoryServices.DirectoryEntry = New System.DirectoryServices.DirectoryEntry(_path, domainPath, pass)
-        Dim o As Object
         Dim srch As System.DirectoryServices.DirectorySearcher
         Dim rs As System.DirectoryServices.SearchResult
 
@@ -186,7 +185,7 @@ Friend Class velvatixIdentity
             srch.Filter = "(SAMAccountName=" & EscapeLdapFilterValue(username) & ")"
             srch.PropertiesToLoad.Add("cn")
             rs = srch.FindOne()
-            pDirectoryEntry = rs
+            pSearchResult = rs
             If rs Is Nothing Then Return False
         Catch ex As Exception
             Throw New Exception("Error authenticating user. " + ex.Message)
@@ -569,9 +568,9 @@ SELECT count([INS_KEY]) FROM [dbo].[SSINSTAL] WHERE substring([INS_KEY],1,5) = @
         Inherits CommandBase
         Private mResult As Boolean
         Private _userId As String = String.Empty
-        Public Shared Function Exists(ByVal usedId As String) As Boolean
+        Public Shared Function Exists(ByVal userId As String) As Boolean
             Dim cmd As New MappedUserCheck
-            cmd._userId = usedId
+            cmd._userId = userId
             cmd = DataPortal.Execute(Of MappedUserCheck)(cmd)
             Return cmd.mResult
         End Function
