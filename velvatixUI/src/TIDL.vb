@@ -61,7 +61,7 @@ Public Class TIDL(Of T)
             If Not table.Columns.Contains(_keyProperty) Then Continue For
             For Each row As DataRow In table.Rows
                 Dim key As String = row(_keyProperty).ToString
-                Dim record As Object = If(CBool(Shared_("Exists", key)), Shared_("GetBO", key), CallByName(_template, "Clone", CallType.Method))
+                Dim record As Object = If(CBool(InvokeShared("Exists", key)), InvokeShared("GetBO", key), CallByName(_template, "Clone", CallType.Method))
                 For Each column As DataColumn In table.Columns
                     Dim target As PropertyInfo = GetType(T).GetProperty(column.ColumnName)
                     If target IsNot Nothing AndAlso target.CanWrite AndAlso Not row.IsNull(column) Then
@@ -75,7 +75,7 @@ Public Class TIDL(Of T)
         Return count
     End Function
 
-    Private Shared Function Shared_(ByVal method As String, ByVal key As String) As Object
+    Private Shared Function InvokeShared(ByVal method As String, ByVal key As String) As Object
         Dim m As MethodInfo = GetType(T).GetMethod(method, BindingFlags.Public Or BindingFlags.Static)
         Return m.Invoke(Nothing, New Object() {key})
     End Function
