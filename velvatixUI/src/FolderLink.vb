@@ -75,9 +75,9 @@ Public Class FolderLink
     End Sub
 
     ''' <summary>
-    ''' Despite its name, this handles the folder box, so F5 there acts like a click.
+    ''' F5 in the folder box acts like a click.
     ''' </summary>
-    Private Sub _dateTextBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles _folderTextBox.KeyDown
+    Private Sub _folderTextBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles _folderTextBox.KeyDown
         If e.KeyCode = Keys.F5 Then
             LinkClicked(Me, Nothing)
         End If
