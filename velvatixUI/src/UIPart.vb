@@ -279,7 +279,7 @@ Public Class UIPart
             _floating = value
             btnChoosePart.Visible = Not _floating
             ' The part passes itself as the business object so the host can re-host it.
-            SendCmd("ChangePartHosting", CObj(Me))
+            SendCmd("ChangePartHosting", Me)
         End Set
     End Property
 
